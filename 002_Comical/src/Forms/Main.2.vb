@@ -1,0 +1,6 @@
+Namespace Forms
+Partial Friend Class Main
+    Inherits System.Windows.Forms.Form
+
+End Class
+End Namespace
