@@ -274,12 +274,12 @@ Public Class GradientPanel
     Public Sub New()
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw Or ControlStyles.UserPaint, True)
         _button1.Visible = False
+        _button1.Size = New Size(75, 23)
         _button1.FlatStyle = FlatStyle.System
         Controls.Add(_button1)
     End Sub
 
     Private Sub PlaceButton()
-        _button1.Size = New Size(75, 23)
         _button1.Location = New Point(Width - _button1.Width - 10, (Height - _button1.Height) \ 2)
     End Sub
 
@@ -287,8 +287,11 @@ Public Class GradientPanel
         RaiseEvent Button1Clicked(Me, e)
     End Sub
 
-    Protected Overrides Sub OnResize(e As EventArgs)
-        MyBase.OnResize(e)
+    ''' <summary>
+    ''' Runs after a resize and after the form scales its controls, so the button stays at the right.
+    ''' </summary>
+    Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+        MyBase.OnLayout(e)
         PlaceButton()
     End Sub
 

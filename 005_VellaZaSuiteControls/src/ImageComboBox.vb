@@ -13,6 +13,7 @@ Public Class ImageComboBox
         End Get
         Set(value As ImageList)
             _imageList = value
+            If value IsNot Nothing Then ItemHeight = Math.Max(ItemHeight, value.ImageSize.Height)
             Invalidate()
         End Set
     End Property

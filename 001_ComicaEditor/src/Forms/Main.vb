@@ -15,7 +15,7 @@ Namespace Forms
         End Sub
 
         Private Sub cboSource_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboSource.SelectedIndexChanged
-            ' The combo item order must match Int2SourceTypes: backup, core, custom.
+            ' The combo item order must match LoadComics: Comics.xml, then ComicsUser.xml.
             Common.Locations.LoadComics(cboSource.SelectedIndex)
         End Sub
 
