@@ -390,10 +390,10 @@ Public Class ExceptionDetails
         '
         ' take the first two methods of the stack trace
         Dim iTrimChars() As Char = {" "c, ControlChars.Cr, ControlChars.Lf}
-        ' Splitting on CR leaves each following line with a leading LF. iTrimChars removes it
+        ' Splitting on LF leaves a CR at the end of CRLF lines. iTrimChars removes it
         ' along with spaces. The first two frames feed the checksum together with name, version,
         ' message and comments, so the same crash with the same comments yields the same crc.
-        Dim sMethods() As String = Me.PiqueHandler.ThreadException.Exception.StackTrace.Split({ControlChars.Cr})
+        Dim sMethods() As String = Me.PiqueHandler.ThreadException.Exception.StackTrace.Split({ControlChars.Lf})
         '
         Dim sStackMethod1 As String = sMethods(0).Trim(iTrimChars)
         Dim sStackMethod2 As String = sMethods(1).Trim(iTrimChars)
