@@ -1120,8 +1120,8 @@ eFunction:
                 url &= "/" & path
             ElseIf path.StartsWith("/") = True Then
                 ' A root-relative path replaces the whole path of the page, keeping only its
-                ' scheme and host.
-                url = href1.Scheme & Uri.SchemeDelimiter & href1.Host & path
+                ' scheme, host and port.
+                url = href1.Scheme & Uri.SchemeDelimiter & href1.Authority & path
             ElseIf path.StartsWith("/") Then
                 If path.StartsWith("/") Then
                     url = href1.Scheme & Uri.SchemeDelimiter & href1.Host & path
@@ -1192,7 +1192,7 @@ eFunction:
             If Not url.EndsWith("/") AndAlso Not path.StartsWith("/") Then
                 url &= "/" & path
             ElseIf path.StartsWith("/") Then
-                url = href1.Scheme & Uri.SchemeDelimiter & href1.Host & path
+                url = href1.Scheme & Uri.SchemeDelimiter & href1.Authority & path
             ElseIf url.EndsWith("/") AndAlso path.StartsWith("/") Then
                 url &= path.Substring(1)
             Else

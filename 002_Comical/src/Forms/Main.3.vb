@@ -11,8 +11,8 @@ Namespace Forms
 Partial Friend Class Main
 	Inherits System.Windows.Forms.Form
 
-	Private Property Title As String
-	Friend Property IsStartingUp As Boolean
+	Private Property Title As String = "Comical"
+	Friend Property IsStartingUp As Boolean = True
 	Private Property UserFired As Boolean
 	Private Property DoHideOnShow As Boolean
 	Friend Property UserIsRenamingComic As Boolean
@@ -141,6 +141,8 @@ Partial Friend Class Main
 
 		'Start the startup update checks timer
 		If (Settings.Main.CheckForApplicationUpdate Or Settings.Main.CheckForNewComics) Then Me.tmrStartupUpdateChecks.Enabled = True
+
+		AddHandler Microsoft.Win32.SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
 
 		IsStartingUp = False
 	End Sub

@@ -147,11 +147,11 @@ Namespace Forms
 
     Friend Sub lvwComics_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvwComics.DoubleClick
       ' Ignored while a comic download is in progress.
-      If Me.lvwComics.SelectedItems.Count = 0 OrElse Download.IsDownloadingComic Then Exit Sub
+      If Me.lvwComics.SelectedItems.Count = 0 OrElse Comics.Download.IsDownloadingComic Then Exit Sub
 
       If TypeOf Me.lvwComics.SelectedItems(0).Tag IsNot VirtualComic Then
-        Dim options As New Download.ComicDownloadParameters(Me.lvwComics.SelectedItems(0))
-        Download.DownloadSelectedComic(options)
+        Dim options As New Comics.Download.ComicDownloadParameters(Me.lvwComics.SelectedItems(0))
+        Comics.Download.DownloadSelectedComic(options)
       Else
         Dim selectedVirtualComic As VirtualComic = DirectCast(Me.lvwComics.SelectedItems(0).Tag, VirtualComic)
         ' A missing directory is skipped silently. Otherwise the shell opens the folder.
@@ -332,6 +332,13 @@ Namespace Forms
       End If
     End Sub
 
+    Private Sub picComic_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picComic.MouseDown
+      ' The grab point, in picture coordinates, that picComic_MouseMove pans from.
+      Me.IsMouseDown = (e.Button = Windows.Forms.MouseButtons.Left)
+      Me.MouseStartPoint = e.Location
+      Me.SetMouseCursor()
+    End Sub
+
     Private Sub picComic_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picComic.MouseUp
       Me.IsMouseDown = False
       Me.SetMouseCursor()
@@ -362,7 +369,7 @@ Namespace Forms
         End If
         ' The Stop button stays visible, disabled, while a check or download is still winding
         ' down.
-        If Not Comics.Update.IsCheckingForUpdates AndAlso Not Download.IsDownloadingComic Then Me.mnuStop.Visible = False
+        If Not Comics.Update.IsCheckingForUpdates AndAlso Not Comics.Download.IsDownloadingComic Then Me.mnuStop.Visible = False
       End If
     End Sub
 

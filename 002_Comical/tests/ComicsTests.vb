@@ -1,0 +1,359 @@
+Imports System.Net
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Comical
+Imports Comical.Comics
+Imports VellaZa.Libraries.Comic
+
+''' <summary>
+''' The comic jobs of Comical.Comics, run in the main window against a small comic website served
+''' here: strips 1 to 5, each page with its image and links to the previous and next page.
+''' </summary>
+<Collection("Comical window")>
+Public Class ComicsTests
+    Implements IDisposable
+
+    Private ReadOnly Listener As New HttpListener
+    Private ReadOnly Site As String
+    Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "comics-tests-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Reports As New List(Of String)
+    Private Main As Forms.Main
+
+    Public Sub New()
+        Dim port As Integer = New Random().Next(20000, 40000)
+        Site = "http://127.0.0.1:" & port & "/"
+        Listener.Prefixes.Add(Site)
+        Listener.Start()
+        Listener.BeginGetContext(AddressOf Serve, Nothing)
+
+        Common.Locations.Path.ApplicationData = Root
+        Common.Locations.Path.ComicsArchive = Path.Combine(Root, "Archive")
+        Common.Locations.File.Comics = Path.Combine(Root, "Comics.xml")
+        Common.Locations.File.ComicsUser = Path.Combine(Root, "ComicsUser.xml")
+        Common.Locations.File.ComicsVersions = Path.Combine(Root, "ComicsVersions.xml")
+        Common.Locations.File.ComicsVirtual = Path.Combine(Root, "ComicsVirtual.ini")
+        Common.Locations.File.Settings = Path.Combine(Root, "Settings.xml")
+        Directory.CreateDirectory(Root)
+        Global.Comical.My.MySettings.Default("AuthorServerUrl") = Site
+        Update.StopPressed = False
+        Comic.CurrentComic = Nothing
+        Comic.CurrentFilename = Nothing
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Common.Forms.ArchiveBrowser IsNot Nothing Then Common.Forms.ArchiveBrowser.Close()
+        If Main IsNot Nothing Then Main.Close() : Main.Dispose()
+        Listener.Close()
+        Try
+            Directory.Delete(Root, True)
+        Catch
+        End Try
+    End Sub
+
+#Region "The comic website"
+
+    Private Sub Serve(result As IAsyncResult)
+        Dim context As HttpListenerContext
+        Try
+            context = Listener.EndGetContext(result)
+            Listener.BeginGetContext(AddressOf Serve, Nothing)
+        Catch
+            Return
+        End Try
+
+        Dim parts() As String = context.Request.Url.AbsolutePath.Trim("/"c).Split("/"c)
+        Dim body As Byte() = New Byte() {}
+        Dim n As Integer = If(parts(0) = "latest", 5, If(parts.Length > 1, CInt(Val(parts(1))), 0))
+
+        If context.Request.HttpMethod = "POST" Then
+            Using reader As New StreamReader(context.Request.InputStream)
+                SyncLock Reports
+                    Reports.Add(parts(0) & "?" & reader.ReadToEnd)
+                End SyncLock
+            End Using
+        ElseIf parts(0) = "img" Then
+            Using image As New Drawing.Bitmap(20 + n, 10), stream As New MemoryStream
+                image.Save(stream, Drawing.Imaging.ImageFormat.Png)
+                body = stream.ToArray
+            End Using
+            context.Response.ContentType = "image/png"
+        ElseIf parts(0) = "latest" OrElse parts(0) = "s" Then
+            Dim html As String = "<html><body><img src=""" & Site & "img/" & n & ".png"">"
+            If n > 1 Then html &= "<a href=""" & Site & "s/" & (n - 1) & "?prev"">Previous</a>"
+            If n < 5 Then html &= "<a href=""" & Site & "s/" & (n + 1) & "?next"">Next</a>"
+            body = Text.Encoding.UTF8.GetBytes(html & "</body></html>")
+            context.Response.ContentType = "text/html"
+        Else
+            body = Text.Encoding.UTF8.GetBytes("<html><body><p>Nothing here</p></body></html>")
+            context.Response.ContentType = "text/html"
+        End If
+
+        context.Response.OutputStream.Write(body, 0, body.Length)
+        context.Response.Close()
+    End Sub
+
+#End Region
+
+#Region "Helpers"
+
+    ''' <summary>
+    ''' Writes the comics database and settings, then starts the main window as Comical does.
+    ''' </summary>
+    Private Sub Start(configure As Action(Of Types.Settings), ParamArray favourites() As String)
+        Dim database As New Database With {.Version = 999999}
+        For Each name As String In {"Strips", "Others", "Broken"}
+            database.Definitions.Add(New Definition(name, Site, Site & If(name = "Broken", "broken", "latest"), Rating.Everyone, "/img/") With {
+                .PreviousComicUrl = "prev", .PreviousRedirectUrl = "\?prev", .NextComicUrl = "next", .NextRedirectUrl = "\?next"})
+        Next
+        Utility.File.Save(database, Common.Locations.File.Comics)
+
+        Dim versions As New List(Of VellaZa.Libraries.Comic.Version)
+        For Each name As String In favourites
+            versions.Add(New VellaZa.Libraries.Comic.Version(name) With {.IsFavourite = True})
+        Next
+        If versions.Count > 0 Then Utility.File.Save(versions, Common.Locations.File.ComicsVersions)
+
+        Dim settings As New Types.Settings With {.CheckForApplicationUpdate = False, .CheckForNewComics = False, .ShowTrayIcon = False,
+                                                 .ArchiveComics = Enumeration.ArchiveComicsType.All, .ArchivePath = Common.Locations.Path.ComicsArchive}
+        configure?.Invoke(settings)
+        Common.Settings.Main = settings
+        Common.Settings.Save()
+
+        Main = New Forms.Main
+        Main.Show()
+        Pump(Function() True)
+    End Sub
+
+    Private Function Pump(done As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
+        Dim until As Date = Date.Now.AddSeconds(seconds)
+        Do
+            Application.DoEvents()
+            If done() Then Return True
+            Thread.Sleep(20)
+        Loop While Date.Now < until
+        Return False
+    End Function
+
+    Private Function Idle() As Boolean
+        Return Not Comics.Download.IsDownloadingComic AndAlso Not Update.IsCheckingForUpdates AndAlso Not Update.IsCatchingUp AndAlso
+               Not Update.IsDownloadingAllUnread AndAlso Not ArchiveBrowser.IsDownloadingWebArchive
+    End Function
+
+    Private Function Item(name As String) As ListViewItem
+        Return Main.lvwComics.Items.Cast(Of ListViewItem).First(Function(i) i.Text = name)
+    End Function
+
+    Private Sub SelectComic(name As String)
+        Main.lvwComics.SelectedItems.Clear()
+        Item(name).Selected = True
+        Pump(Function() Comic.CurrentComic IsNot Nothing AndAlso Comic.CurrentComic.Name = name)
+    End Sub
+
+    ''' <summary>
+    ''' Puts strips of the test site into the comic's archive as the download names them.
+    ''' </summary>
+    Private Function ArchiveStrips(name As String, ParamArray strips() As Integer) As String
+        Dim folder As String = Path.Combine(Common.Locations.Path.ComicsArchive, name)
+        Directory.CreateDirectory(folder)
+        Dim def As Definition = Comic.Service.GetComicByName(name)
+        For Each n As Integer In strips
+            Using image As New Drawing.Bitmap(5, 5)
+                image.Save(Path.Combine(folder, Archive.GetStripName(def, Site & "img/" & n & ".png") & ".png"), Drawing.Imaging.ImageFormat.Png)
+            End Using
+        Next
+        Return folder
+    End Function
+
+    Private Function Strips(name As String) As String()
+        Dim folder As String = Path.Combine(Common.Locations.Path.ComicsArchive, name)
+        If Not Directory.Exists(folder) Then Return New String() {}
+        Return Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray
+    End Function
+
+    Private Sub DownloadSelected()
+        Main.lvwComics_DoubleClick(Main.lvwComics, EventArgs.Empty)
+        Assert.True(Pump(AddressOf Idle))
+    End Sub
+
+#End Region
+
+    <Fact>
+    Public Sub SelectingComicShowsBookmarkElseLastStripAndWalksTheArchive()
+        Start(Nothing)
+        ArchiveStrips("Strips", 1, 2, 3)
+        SelectComic("Others")
+        SelectComic("Strips")
+
+        Assert.EndsWith("strips-img-3.png", Comic.CurrentFilename)
+        Assert.Contains("3/3", Main.mnuArchiveIndicator.Text)
+        Assert.False(Main.mnuGoNext.Enabled)
+        Main.lvwComics_KeyUp(Main.lvwComics, New KeyEventArgs(Keys.Left))
+        Pump(Function() True)
+        Assert.Contains("2/3", Main.mnuArchiveIndicator.Text)
+        Assert.True(Main.mnuGoNext.Enabled AndAlso Main.mnuGoFirst.Enabled)
+
+        ' The bookmark is kept in the versions file (with the comic's version) and shown when the
+        ' comic is selected again.
+        Comic.CurrentComic.Version = "img-3.png"
+        ArchiveBrowser.BookmarkedFilename = Archive.List(0)
+        Assert.Contains("BookmarkedStrip=""strips-img-1.png""", File.ReadAllText(Common.Locations.File.ComicsVersions))
+        SelectComic("Others")
+        SelectComic("Strips")
+        Assert.EndsWith("strips-img-1.png", Comic.CurrentFilename)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadArchivesTheLatestStripShowsItAndMarksItRead()
+        Start(Nothing)
+        SelectComic("Strips")
+        Comic.CurrentComic.IsNew = True
+        DownloadSelected()
+
+        Assert.Equal({"strips-img-5.png"}, Strips("Strips"))
+        Assert.EndsWith("strips-img-5.png", Comic.CurrentFilename)
+        Assert.Contains("1/1", Main.mnuArchiveIndicator.Text)
+        Assert.False(Comic.CurrentComic.IsNew)
+        Assert.Equal("img-5.png", Comic.CurrentComic.Version)
+        Assert.Contains("img-5.png", File.ReadAllText(Common.Locations.File.ComicsVersions))
+    End Sub
+
+    <Fact>
+    Public Sub DownloadKeepsOnlyFavouritesWhenArchiveComicsIsFavourites()
+        Start(Sub(s) s.ArchiveComics = Enumeration.ArchiveComicsType.Favourites, "Others")
+        SelectComic("Strips")
+        DownloadSelected()
+        SelectComic("Others")
+        DownloadSelected()
+
+        Assert.Empty(Strips("Strips"))
+        Assert.Equal({"others-img-5.png"}, Strips("Others"))
+        Assert.NotNull(Main.picComic.Image)
+    End Sub
+
+    <Fact>
+    Public Sub FailingDefinitionShowsTheParseErrorSplash()
+        Start(Nothing)
+        SelectComic("Broken")
+        DownloadSelected()
+
+        Assert.Equal("Comic Parse Error", Main.labHeader.Text)
+        Assert.Equal(Enumeration.ListviewItemImage.Fail.ToString, Item("Broken").ImageKey)
+    End Sub
+
+    <Fact>
+    Public Sub CatchUpStopsAfterCatchUpCountStripsAlreadyOnDisk()
+        Start(Sub(s) s.CatchUpCount = 2)
+        SelectComic("Strips")
+        DownloadSelected()
+        ArchiveStrips("Strips", 2, 3)
+
+        Main.CatchUp()
+        Assert.True(Pump(AddressOf Idle))
+
+        Assert.Equal({"strips-img-2.png", "strips-img-3.png", "strips-img-4.png", "strips-img-5.png"}, Strips("Strips"))
+        Assert.True(Main.cboCategory.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadPreviousGoesOnUntilItMeetsStripsItHas()
+        Start(Nothing)
+        SelectComic("Strips")
+        DownloadSelected()
+        ArchiveStrips("Strips", 1, 2)
+
+        Main.mnuComics_ThisComic_DownloadPrevious.PerformClick()
+        Assert.True(Pump(AddressOf Idle))
+
+        Assert.Equal(5, Strips("Strips").Length)
+        Assert.Equal("Archive Downloaded", Main.labHeader.Text)
+        Assert.Equal(5, Common.Forms.ArchiveBrowser.lstArchive.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveBrowserDeletesAStripAndShowsTheNext()
+        Start(Nothing)
+        ArchiveStrips("Strips", 1, 2, 3)
+        SelectComic("Strips")
+        Common.Forms.ShowArchiveBrowser()
+        Archive.DisplayFirstComic()
+
+        Common.Forms.ArchiveBrowser.tbrMain_Delete.PerformClick()
+
+        Assert.Equal({"strips-img-2.png", "strips-img-3.png"}, Strips("Strips"))
+        Assert.EndsWith("strips-img-2.png", Comic.CurrentFilename)
+        Assert.Equal(2, Common.Forms.ArchiveBrowser.lstArchive.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AutomaticCheckOfFavouritesTakesOnlyFavouritesAndMarksThemNew()
+        Start(Nothing, "Others")
+        Main.mnuComics_CheckForUpdates.PerformClick()
+        Assert.True(Pump(AddressOf Idle))
+
+        Assert.True(Comic.Service.GetComicByName("Others").IsNew)
+        Assert.False(Comic.Service.GetComicByName("Strips").IsNew)
+        Assert.False(Update.IsAutoComicUpdateCheck)
+        Assert.False(Main.mnuStop.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub CheckOfBrokenComicMarksItFailed()
+        Start(Nothing)
+        Update.CheckForComicUpdates(New List(Of ListViewItem) From {Item("Broken"), Item("Strips")})
+        Assert.True(Pump(AddressOf Idle))
+
+        Assert.Equal(Enumeration.ListviewItemImage.Fail.ToString, Item("Broken").ImageKey)
+        Assert.True(Comic.Service.GetComicByName("Strips").IsNew)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadAllUnreadArchivesNewComicsAsUnreadDownloaded()
+        Start(Nothing)
+        Comic.Service.GetComicByName("Others").IsNew = True
+        Main.mnuComics_DownloadAllUnread.PerformClick()
+        Assert.True(Pump(AddressOf Idle))
+
+        Dim others As Definition = Comic.Service.GetComicByName("Others")
+        Assert.Equal({"others-img-5.png"}, Strips("Others"))
+        Assert.False(others.IsNew)
+        Assert.True(others.IsDownloadedNew)
+        Assert.Empty(Strips("Strips"))
+    End Sub
+
+    <Fact>
+    Public Sub ViewNextNewComicSelectsAndDownloadsIt()
+        Start(Nothing)
+        SelectComic("Broken")
+        Comic.Service.GetComicByName("Strips").IsNew = True
+
+        Comic.SelectNextNewComic(True)
+        Assert.True(Pump(AddressOf Idle))
+
+        Assert.Equal("Strips", Main.lvwComics.SelectedItems(0).Text)
+        Assert.Equal({"strips-img-5.png"}, Strips("Strips"))
+    End Sub
+
+    <Fact>
+    Public Sub ReportIsSentToTheAuthorsServer()
+        Start(Nothing)
+        SelectComic("Strips")
+
+        Comic.ReportComics(Enumeration.ReportType.NotWorking)
+
+        Assert.True(Pump(Function() Reports.Count > 0))
+        Assert.StartsWith("comics?", Reports(0))
+        Assert.Contains("type=NotWorking", Reports(0))
+        Assert.Contains("comic=Strips", Reports(0))
+    End Sub
+
+    <Fact>
+    Public Sub VirtualComicTypeIsLinkForIniSectionsAndCopyForArchiveFolders()
+        Start(Nothing)
+        File.WriteAllText(Common.Locations.File.ComicsVirtual, "[Linked]" & vbLf & "Path=" & Root & vbLf)
+        Directory.CreateDirectory(Path.Combine(Common.Locations.Path.ComicsArchive, "Copied"))
+
+        Assert.Equal(Enumeration.VirtualType.Link, Comic.GetVirtualComicType("Linked"))
+        Assert.Equal(Enumeration.VirtualType.Copy, Comic.GetVirtualComicType("Copied"))
+        Assert.Equal(Enumeration.VirtualType.Unknown, Comic.GetVirtualComicType("Nowhere"))
+    End Sub
+End Class
