@@ -1,9 +1,94 @@
+''' <summary>The comics database jobs that need no network: loading with the user's database merged in, saving, and versions.</summary>
 Public Class ComicsTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "comics-tests-" & Guid.NewGuid().ToString("N"))).FullName
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Folder, True)
+    End Sub
+
+    ''' <summary>Writes a database file holding the given Definition elements, and returns its path.</summary>
+    Friend Shared Function WriteDatabase(folder As String, fileName As String, definitions As String) As String
+        Dim fullName As String = Path.Combine(folder, fileName)
+        File.WriteAllText(fullName, "<?xml version=""1.0"" encoding=""utf-8""?><Database><Name>Test</Name><Version>2</Version><Definitions>" & definitions & "</Definitions></Database>")
+        Return fullName
+    End Function
+
+    Private Function LoadComics(Optional versions As String = Nothing) As Comics
+        Dim main As String = WriteDatabase(Folder, "Comics.xml", "<Definition Name=""Shared"" Notes=""main"" /><Definition Name=""B Comic"" PublisherUrl=""http://comics.test/b/"" />")
+        Dim user As String = WriteDatabase(Folder, "ComicsUser.xml", "<Definition Name=""shared"" Notes=""user"" /><Definition Name=""A User"" />")
+        Dim versionsFile As String = Path.Combine(Folder, "ComicsVersions.xml")
+        If versions IsNot Nothing Then File.WriteAllText(versionsFile, "<ArrayOfVersion>" & versions & "</ArrayOfVersion>")
+
+        Dim comics As New Comics(main, user, versionsFile)
+        Assert.True(comics.Load())
+        Return comics
+    End Function
 
     <Fact>
-    Public Sub NewComicsHasNoDefinitionsFile()
-        Using comics As New VellaZa.Libraries.Comic.Comics()
-            Assert.Equal("", comics.DefinitionsFilename)
+    Public Sub LoadMergesTheUserDatabaseReplacingMainDefinitionsOfTheSameName()
+        Using comics As Comics = LoadComics()
+            Assert.Equal({"A User", "B Comic", "shared"}, comics.Database.Definitions.Select(Function(d) d.Name))
+            Assert.Equal({True, False, True}, comics.Database.Definitions.Select(Function(d) d.IsCustom))
+            Assert.Equal("user", comics.GetComicByName("Shared").Notes)
+            Assert.All(comics.Database.Definitions, Sub(d) Assert.Same(comics, d.Parent))
+            ' A definition without a latest URL starts from its publisher's.
+            Assert.Equal("http://comics.test/b/", comics.GetComicByName("B Comic").LatestComicUrl)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadOfAMissingMainFileFailsYetMergesTheUserComics()
+        Dim user As String = WriteDatabase(Folder, "ComicsUser.xml", "<Definition Name=""A User"" />")
+
+        Using comics As New Comics(Path.Combine(Folder, "missing.xml"), user, Path.Combine(Folder, "v.xml"))
+            Assert.False(comics.Load())
+            Assert.True(comics.GetComicByName("A User").IsCustom)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheMainDefinitionsWithoutTheUserOnesAndTheVersions()
+        Using comics As Comics = LoadComics()
+            comics.GetComicByName("B Comic").Version = "b-1.png"
+            comics.GetComicByName("A User").Version = "a-1.png"
+
+            comics.Save()
+
+            Dim saved As Database = Utility.File.Load(Of Database)(comics.DefinitionsFilename)
+            Assert.Equal({"B Comic"}, saved.Definitions.Select(Function(d) d.Name))
+            Dim versions As List(Of Version) = Utility.File.Load(Of List(Of Version))(comics.VersionsFilename)
+            Assert.Equal({"B Comic:b-1.png"}, versions.Select(Function(v) v.ComicName & ":" & v.ComicVersion))
+            ' The user comics are back in the loaded database.
+            Assert.Equal(3, comics.Database.Definitions.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadVersionsAppliesTheStoredVersionsAndFlags()
+        Using comics As Comics = LoadComics("<Version ComicName=""b comic"" ComicVersion=""b-7.png"" IsNew=""true"" IsFavourite=""true""><IsDownloadedNew>true</IsDownloadedNew></Version>" &
+                                            "<Version ComicName=""A User"" ComicVersion=""a-3.png"" />")
+            Dim b As Definition = comics.GetComicByName("B Comic")
+            Assert.Equal("b-7.png", b.Version)
+            Assert.True(b.IsNew AndAlso b.IsFavourite AndAlso b.IsDownloadedNew)
+            Assert.Equal("a-3.png", comics.GetComicByName("A User").Version)
+            Assert.Equal("", comics.GetComicByName("Shared").Version)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MarkAsUnreadAndIsFavouriteReachTheVersionEntry()
+        Using comics As Comics = LoadComics("<Version ComicName=""B Comic"" ComicVersion=""b-7.png"" IsFavourite=""true"" />")
+            Dim b As Definition = comics.GetComicByName("B Comic")
+
+            b.IsFavourite = False
+            b.MarkAsUnread()
+
+            Dim entry As Version = comics.GetVersionByName("B Comic")
+            Assert.False(entry.IsFavourite)
+            Assert.Equal("", entry.ComicVersion)
+            Assert.True(b.IsNew)
         End Using
     End Sub
 

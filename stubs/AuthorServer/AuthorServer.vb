@@ -2,9 +2,9 @@
 ''' Stand-in for the author's web server, which cannot be had. It listens on 127.0.0.1 (port from
 ''' the command line, default 8077) and keeps every form posted to it as a report, one file a
 ''' report, in a folder (second argument, default "reports"): a post to /pique (VellaZa.Pique's
-''' crash report) is stored as pique-N.txt, its fields URL-decoded, one "name=value" a field. The
-''' answer is one line that names the file. Other requests get 404; further endpoints (other
-''' reports, the update check) go in as cases of Handle.
+''' crash report) or /comics (Comical's comic report) is stored as pique-N.txt or comics-N.txt, its
+''' fields URL-decoded, one "name=value" a field. The answer is one line that names the file.
+''' GET /comical/... is Comical's update check (UpdateCheck.vb). Other requests get 404.
 ''' Usage: mono AuthorServer.exe [port] [folder]
 ''' </summary>
 Module AuthorServer
@@ -33,8 +33,10 @@ Module AuthorServer
     Sub Handle(ByVal context As HttpListenerContext)
         Dim kind As String = context.Request.Url.AbsolutePath.Trim("/"c).ToLowerInvariant
         Select Case True
-            Case context.Request.HttpMethod = "POST" AndAlso kind = "pique"
+            Case context.Request.HttpMethod = "POST" AndAlso (kind = "pique" OrElse kind = "comics")
                 Answer(context, "Thank you, the report was stored as " & StoreReport(context, kind) & ".")
+            Case context.Request.HttpMethod = "GET" AndAlso kind.StartsWith("comical/")
+                UpdateCheck.Serve(context, kind)
             Case Else
                 context.Response.StatusCode = 404
                 Answer(context, "Not found: " & context.Request.Url.AbsolutePath)

@@ -8,9 +8,7 @@
 '''   GET /comical/comics.xml  Comics.xml as it is: the newest comics database, whose Database
 '''                            Version attribute is compared with the one loaded, and which is
 '''                            installed over the user's Comics.xml when newer.
-''' A missing file gives 404. AuthorServer.Handle routes to it with
-'''   Case context.Request.HttpMethod = "GET" AndAlso kind.StartsWith("comical/")
-'''       UpdateCheck.Serve(context, kind)
+''' A missing file gives 404.
 ''' </summary>
 Module UpdateCheck
 

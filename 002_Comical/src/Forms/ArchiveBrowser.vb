@@ -89,7 +89,7 @@ Friend Class ArchiveBrowser
         Try
             ' Mono's shell execute fails here for folders, so on Linux the desktop's opener is run.
             If Common.Settings.OSPlatform = Enumeration.OsPlatform.Linux Then
-                Process.Start("xdg-open",  & folder & )
+                Process.Start("xdg-open", ControlChars.Quote & folder & ControlChars.Quote)
             Else
                 Process.Start(folder)
             End If

@@ -119,10 +119,10 @@ Partial Friend Class Main
         Me.mnuGoPrevious = New ToolStripMenuItem("<")
         Me.mnuGoNext = New ToolStripMenuItem(">")
         Me.mnuGoLast = New ToolStripMenuItem(">|")
-        Me.mnuGoWebsiteFirst = New ToolStripMenuItem("Website |<")
-        Me.mnuGoWebsitePrevious = New ToolStripMenuItem("Website <")
-        Me.mnuGoWebsiteNext = New ToolStripMenuItem("Website >")
-        Me.mnuGoWebsiteLast = New ToolStripMenuItem("Website >|")
+        Me.mnuGoWebsiteFirst = New ToolStripMenuItem("Web |<")
+        Me.mnuGoWebsitePrevious = New ToolStripMenuItem("Web <")
+        Me.mnuGoWebsiteNext = New ToolStripMenuItem("Web >")
+        Me.mnuGoWebsiteLast = New ToolStripMenuItem("Web >|")
         Me.mnuStop = New ToolStripMenuItem("Stop")
         Me.mnuArchiveBrowser = New ToolStripMenuItem("Archive")
         Me.mnuArchiveIndicator = New ToolStripMenuItem()
@@ -164,7 +164,7 @@ Partial Friend Class Main
 
         Me.SplitContainer.Dock = DockStyle.Fill
         Me.SplitContainer.FixedPanel = FixedPanel.Panel1
-        Me.SplitContainer.Size = New Size(800, 546)
+        Me.SplitContainer.Size = New Size(960, 616)
         Me.SplitContainer.SplitterDistance = 250
         Me.MenuStrip.SuspendLayout()
         Me.SplitContainer.Panel1.SuspendLayout()
@@ -358,7 +358,7 @@ Partial Friend Class Main
         '
         'Main
         '
-        Me.ClientSize = New Size(800, 570)
+        Me.ClientSize = New Size(960, 640)
         Me.Controls.Add(Me.SplitContainer)
         Me.Controls.Add(Me.panelMenu)
         Me.Controls.Add(Me.graInformation)
