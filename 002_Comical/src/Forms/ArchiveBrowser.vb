@@ -87,12 +87,7 @@ Friend Class ArchiveBrowser
         If folder Is Nothing OrElse Not Directory.Exists(folder) Then Return
 
         Try
-            ' Mono's shell execute fails here for folders, so on Linux the desktop's opener is run.
-            If Common.Settings.OSPlatform = Enumeration.OsPlatform.Linux Then
-                Process.Start("xdg-open", ControlChars.Quote & folder & ControlChars.Quote)
-            Else
-                Process.Start(folder)
-            End If
+            Helpers.General.Open(folder)
         Catch ex As Exception
             MessageBox.Show("There was a problem opening the comic's folder." & ControlChars.NewLine & ControlChars.NewLine & _
                             "    Error: " & ex.Message, "Open Containing Folder", MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -157,7 +157,7 @@ Namespace Forms
         ' A missing directory is skipped silently. Otherwise the shell opens the folder.
         If Helpers.IO.DirectoryExists(selectedVirtualComic.Directory) Then
           Try
-            Process.Start(selectedVirtualComic.Directory)
+            Helpers.General.Open(selectedVirtualComic.Directory)
           Catch ex As Exception
             MessageBox.Show("There seemed to be a problem trying to open the " & selectedVirtualComic.Name & " comic's directory." & ControlChars.NewLine & ControlChars.NewLine & _
                             "    Error: " & ex.Message, "Open Comic's Directory", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -616,7 +616,7 @@ Namespace Forms
     Private Sub mnuComics_Definitions_EditDefault_Click(sender As Object, e As EventArgs) Handles mnuComics_Definitions_EditDefault.Click
       Try
         ' Opens the definitions file in whatever application the system associates with XML.
-        Process.Start(Locations.File.Comics)
+        Helpers.General.Open(Locations.File.Comics)
       Catch ex As Exception
         MessageBox.Show("There was an error while launching the default system application associated with XML files." & ControlChars.NewLine & ControlChars.NewLine & _
                         "  Error: " & ex.Message, "Edit Default Definitions", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -632,7 +632,7 @@ Namespace Forms
                         "ComicsUser: " & Locations.File.ComicsUser, "Edit Your Comics", MessageBoxButtons.OK, MessageBoxIcon.Warning)
       Else
         Try
-          Process.Start(Locations.File.ComicsUser)
+          Helpers.General.Open(Locations.File.ComicsUser)
 
         Catch ex As Exception
           MessageBox.Show("There was an error while launching the default system application associated with XML files." & ControlChars.NewLine & ControlChars.NewLine & _

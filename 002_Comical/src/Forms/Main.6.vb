@@ -67,6 +67,7 @@ Partial Class Main
             If Me.picComic.Image IsNot Nothing Then Me.picComic.BringToFront()
 
             txt.Dispose()
+            txtDocumentation = Nothing
         End If
     End Sub
 
