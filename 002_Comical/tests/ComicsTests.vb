@@ -15,7 +15,7 @@ Public Class ComicsTests
 
     Private ReadOnly Listener As New HttpListener
     Private ReadOnly Site As String
-    Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "comics-tests-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Root As String = ComicalWindow.UseNewFolder("comics-tests")
     Private ReadOnly Reports As New List(Of String)
     Private Main As Forms.Main
 
@@ -26,14 +26,6 @@ Public Class ComicsTests
         Listener.Start()
         Listener.BeginGetContext(AddressOf Serve, Nothing)
 
-        Common.Locations.Path.ApplicationData = Root
-        Common.Locations.Path.ComicsArchive = Path.Combine(Root, "Archive")
-        Common.Locations.File.Comics = Path.Combine(Root, "Comics.xml")
-        Common.Locations.File.ComicsUser = Path.Combine(Root, "ComicsUser.xml")
-        Common.Locations.File.ComicsVersions = Path.Combine(Root, "ComicsVersions.xml")
-        Common.Locations.File.ComicsVirtual = Path.Combine(Root, "ComicsVirtual.ini")
-        Common.Locations.File.Settings = Path.Combine(Root, "Settings.xml")
-        Directory.CreateDirectory(Root)
         Global.Comical.My.MySettings.Default("AuthorServerUrl") = Site
         Update.StopPressed = False
         Comic.CurrentComic = Nothing
@@ -44,10 +36,7 @@ Public Class ComicsTests
         If Common.Forms.ArchiveBrowser IsNot Nothing Then Common.Forms.ArchiveBrowser.Close()
         If Main IsNot Nothing Then Main.Close() : Main.Dispose()
         Listener.Close()
-        Try
-            Directory.Delete(Root, True)
-        Catch
-        End Try
+        ComicalWindow.DeleteFolder(Root)
     End Sub
 
 #Region "The comic website"
@@ -116,23 +105,8 @@ Public Class ComicsTests
         Dim settings As New Types.Settings With {.CheckForApplicationUpdate = False, .CheckForNewComics = False, .ShowTrayIcon = False,
                                                  .ArchiveComics = Enumeration.ArchiveComicsType.All, .ArchivePath = Common.Locations.Path.ComicsArchive}
         configure?.Invoke(settings)
-        Common.Settings.Main = settings
-        Common.Settings.Save()
-
-        Main = New Forms.Main
-        Main.Show()
-        Pump(Function() True)
+        Main = ComicalWindow.Start(settings)
     End Sub
-
-    Private Function Pump(done As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
-        Dim until As Date = Date.Now.AddSeconds(seconds)
-        Do
-            Application.DoEvents()
-            If done() Then Return True
-            Thread.Sleep(20)
-        Loop While Date.Now < until
-        Return False
-    End Function
 
     Private Function Idle() As Boolean
         Return Not Comics.Download.IsDownloadingComic AndAlso Not Update.IsCheckingForUpdates AndAlso Not Update.IsCatchingUp AndAlso

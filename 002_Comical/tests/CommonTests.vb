@@ -14,17 +14,10 @@ Imports VellaZa.Libraries.Comic
 Public Class CommonTests
     Implements IDisposable
 
-    Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "common-tests-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Root As String = ComicalWindow.UseNewFolder("common-tests")
     Private Main As Forms.Main
 
     Public Sub New()
-        Common.Locations.Path.ApplicationData = Root
-        Common.Locations.Path.ComicsArchive = Path.Combine(Root, "Archive")
-        Common.Locations.File.Comics = Path.Combine(Root, "Comics.xml")
-        Common.Locations.File.ComicsUser = Path.Combine(Root, "ComicsUser.xml")
-        Common.Locations.File.ComicsVersions = Path.Combine(Root, "ComicsVersions.xml")
-        Common.Locations.File.ComicsVirtual = Path.Combine(Root, "ComicsVirtual.ini")
-        Common.Locations.File.Settings = Path.Combine(Root, "Settings.xml")
         Common.Locations.File.DefaultComics = Path.Combine(Root, "Shipped", "Comics.xml")
         Directory.CreateDirectory(Path.Combine(Root, "Shipped"))
         Common.Logging.Entries.Clear()
@@ -33,10 +26,7 @@ Public Class CommonTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Main IsNot Nothing AndAlso Not Main.IsDisposed Then Main.Close() : Main.Dispose()
         Common.Settings.Main = New Types.Settings
-        Try
-            Directory.Delete(Root, True)
-        Catch
-        End Try
+        ComicalWindow.DeleteFolder(Root)
     End Sub
 
 #Region "Helpers"
@@ -68,15 +58,6 @@ Public Class CommonTests
         Main = New Forms.Main
         Main.Show()
         Pump(Function() True)
-    End Sub
-
-    Private Shared Sub Pump(done As Func(Of Boolean))
-        Dim until As Date = Date.Now.AddSeconds(20)
-        Do
-            Application.DoEvents()
-            If done() Then Return
-            Thread.Sleep(20)
-        Loop While Date.Now < until
     End Sub
 
     ''' <summary>

@@ -17,7 +17,7 @@ Public Class HelpersTests
 
     Private ReadOnly Listener As New HttpListener
     Private ReadOnly Server As String
-    Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "helpers-tests-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Root As String = ComicalWindow.UseNewFolder("helpers-tests")
     Private ServedVersion As String = "0.0.0.0"
     Private ServedDatabase As Byte()
     Private Main As Forms.Main
@@ -29,14 +29,6 @@ Public Class HelpersTests
         Listener.Start()
         Listener.BeginGetContext(AddressOf Serve, Nothing)
 
-        Common.Locations.Path.ApplicationData = Root
-        Common.Locations.Path.ComicsArchive = Path.Combine(Root, "Archive")
-        Common.Locations.File.Comics = Path.Combine(Root, "Comics.xml")
-        Common.Locations.File.ComicsUser = Path.Combine(Root, "ComicsUser.xml")
-        Common.Locations.File.ComicsVersions = Path.Combine(Root, "ComicsVersions.xml")
-        Common.Locations.File.ComicsVirtual = Path.Combine(Root, "ComicsVirtual.ini")
-        Common.Locations.File.Settings = Path.Combine(Root, "Settings.xml")
-        Directory.CreateDirectory(Common.Locations.Path.ComicsArchive)
         Global.Comical.My.MySettings.Default("AuthorServerUrl") = Server
         Comic.CurrentComic = Nothing
         Comic.CurrentFilename = Nothing
@@ -45,10 +37,7 @@ Public Class HelpersTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Main IsNot Nothing Then Main.Close() : Main.Dispose()
         Listener.Close()
-        Try
-            Directory.Delete(Root, True)
-        Catch
-        End Try
+        ComicalWindow.DeleteFolder(Root)
     End Sub
 
     ''' <summary>
@@ -89,23 +78,8 @@ Public Class HelpersTests
         Dim settings As New Types.Settings With {.CheckForApplicationUpdate = False, .CheckForNewComics = False, .ShowTrayIcon = False,
                                                  .ArchivePath = Common.Locations.Path.ComicsArchive}
         configure?.Invoke(settings)
-        Common.Settings.Main = settings
-        Common.Settings.Save()
-
-        Main = New Forms.Main
-        Main.Show()
-        Pump(Function() True)
+        Main = ComicalWindow.Start(settings)
     End Sub
-
-    Private Function Pump(done As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
-        Dim until As Date = Date.Now.AddSeconds(seconds)
-        Do
-            Application.DoEvents()
-            If done() Then Return True
-            Thread.Sleep(20)
-        Loop While Date.Now < until
-        Return False
-    End Function
 
     Private Function Listed() As String()
         Return Main.lvwComics.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray

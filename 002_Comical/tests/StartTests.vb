@@ -11,26 +11,16 @@ Imports VellaZa.Libraries.Comic
 Public Class StartTests
     Implements IDisposable
 
-    Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "start-tests-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Root As String = ComicalWindow.UseNewFolder("start-tests")
     Private ReadOnly Shipped As String = Path.Combine(Path.GetDirectoryName(GetType(Forms.Main).Assembly.Location), "Comics.xml")
 
     Public Sub New()
-        Common.Locations.Path.ApplicationData = Root
-        Common.Locations.Path.ComicsArchive = Path.Combine(Root, "Archive")
-        Common.Locations.File.Comics = Path.Combine(Root, "Comics.xml")
-        Common.Locations.File.ComicsUser = Path.Combine(Root, "ComicsUser.xml")
-        Common.Locations.File.ComicsVersions = Path.Combine(Root, "ComicsVersions.xml")
-        Common.Locations.File.ComicsVirtual = Path.Combine(Root, "ComicsVirtual.ini")
-        Common.Locations.File.Settings = Path.Combine(Root, "Settings.xml")
         Common.Locations.File.DefaultComics = Shipped
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Common.Settings.Main = New Types.Settings
-        Try
-            Directory.Delete(Root, True)
-        Catch
-        End Try
+        ComicalWindow.DeleteFolder(Root)
     End Sub
 
     ''' <summary>

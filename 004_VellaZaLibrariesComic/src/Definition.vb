@@ -1293,7 +1293,7 @@ eFunction:
     End Sub
     ''' <summary>Converts the ComicItem's URL to a valid filename.</summary>
     ''' <param name="imageUrl">The URL to be processed.</param>
-    Private Function ProcessImageUrlForVersioning(ByVal imageUrl As String) As String
+    Public Function ProcessImageUrlForVersioning(ByVal imageUrl As String) As String
         Dim versionFilePart As String
 
         ' The result is both the version identifier compared in CheckForUpdate and part of the

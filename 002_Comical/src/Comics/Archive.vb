@@ -93,30 +93,11 @@ Namespace Comics
     End Function
 
     ''' <summary>
-    ''' The version the library makes of a strip's image URL, as the definition's VersionMode asks.
-    ''' </summary>
-    Friend Function GetStripVersion(definition As Definition, imageUrl As String) As String
-      Dim version As String
-
-      If definition.VersionMode = VersionMode.Full Then
-        Dim uri As New Uri(imageUrl)
-        version = Utility.File.ValidateFileName(uri.PathAndQuery.Replace("/"c, "-"c).Replace("="c, "-"c).Replace(".php", "").Replace(".asp", "").Replace(".aspx", "").Replace(".html", "").Replace(".htm", ""))
-        For n As Integer = 1 To 3
-          If version.StartsWith("-") AndAlso version.Length > 1 Then version = version.Substring(1)
-        Next
-      Else
-        version = Utility.File.ValidateFileName(Path.GetFileNameWithoutExtension(imageUrl))
-      End If
-
-      Return version
-    End Function
-
-    ''' <summary>
     ''' The name, without extension, that the library gives the downloaded strip: the comic's
     ''' lower-cased name without spaces, a dash, then the strip's version.
     ''' </summary>
     Friend Function GetStripName(definition As Definition, imageUrl As String) As String
-      Return Path.GetFileNameWithoutExtension(Utility.File.ValidateFileName(definition.Name.Replace(" ", "").ToLower) & "-" & GetStripVersion(definition, imageUrl))
+      Return Path.GetFileNameWithoutExtension(Utility.File.ValidateFileName(definition.Name.Replace(" ", "").ToLower) & "-" & definition.ProcessImageUrlForVersioning(imageUrl))
     End Function
 
     ''' <summary>

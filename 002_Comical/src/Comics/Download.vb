@@ -147,7 +147,7 @@ Namespace Comics
 
       If isLatest Then
         ' The latest strip is now read.
-        def.Version = Archive.GetStripVersion(def, comicItem.ImageUrl)
+        def.Version = def.ProcessImageUrlForVersioning(comicItem.ImageUrl)
         def.MarkAsRead()
         If options.IsBackground AndAlso archiveIt Then def.IsDownloadedNew = True
       End If
@@ -263,14 +263,14 @@ Namespace Comics
         End Try
       Next
 
-      Update.IsDownloadingAllUnread = False
-      Update.StopPressed = False
       Common.Gui.SetProgressDisplayPanel(False)
       Comic.RunOnForm(Sub()
                         Common.Forms.Main.cboCategory.Enabled = True
                         If Not Update.IsCheckingForUpdates Then Common.Forms.Main.mnuStop.Visible = False
                       End Sub)
       Common.Gui.SplashText("Download All Unread", count.ToString & " unread comic(s) downloaded.", Enumeration.SplashTextType.Success)
+      Update.IsDownloadingAllUnread = False
+      Update.StopPressed = False
     End Sub
 
     ''' <summary>
