@@ -17,6 +17,8 @@ Public Class ComicsTests
     Private ReadOnly Site As String
     Private ReadOnly Root As String = ComicalWindow.UseNewFolder("comics-tests")
     Private ReadOnly Reports As New List(Of String)
+    ''' <summary>Reset, the site holds its answers until it is set again.</summary>
+    Private ReadOnly Gate As New ManualResetEvent(True)
     Private Main As Forms.Main
 
     Public Sub New()
@@ -35,6 +37,7 @@ Public Class ComicsTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Common.Forms.ArchiveBrowser IsNot Nothing Then Common.Forms.ArchiveBrowser.Close()
         If Main IsNot Nothing Then Main.Close() : Main.Dispose()
+        Gate.Set()
         Listener.Close()
         ComicalWindow.DeleteFolder(Root)
     End Sub
@@ -50,6 +53,7 @@ Public Class ComicsTests
             Return
         End Try
 
+        Gate.WaitOne()
         Dim parts() As String = context.Request.Url.AbsolutePath.Trim("/"c).Split("/"c)
         Dim body As Byte() = New Byte() {}
         Dim n As Integer = If(parts(0) = "latest", 5, If(parts.Length > 1, CInt(Val(parts(1))), 0))
@@ -268,6 +272,50 @@ Public Class ComicsTests
         Assert.False(Comic.Service.GetComicByName("Strips").IsNew)
         Assert.False(Update.IsAutoComicUpdateCheck)
         Assert.False(Main.mnuStop.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub StopEndsTheCheckAfterTheComicsUnderWayAndForceStopEndsItAtOnce()
+        Start(Sub(s) s.UpdateCheckerThreads = 2)
+        Dim items As New List(Of ListViewItem) From {Item("Strips"), Item("Others"), Item("Broken")}
+        Gate.Reset()
+        Update.CheckForComicUpdates(items)
+        Thread.Sleep(500)
+        Main.mnuStop.PerformClick()
+        Gate.Set()
+        Assert.True(Pump(AddressOf Idle))
+        Assert.True(Comic.Service.GetComicByName("Others").IsNew)
+        Assert.Equal(Enumeration.ListviewItemImage.Blank.ToString, Item("Broken").ImageKey)
+        Assert.False(Main.mnuStop.Visible)
+
+        ' Force Stop cuts off the requests under way, and the site still answers afterwards.
+        Gate.Reset()
+        Update.CheckForComicUpdates(items)
+        Main.mnuComics_ForceStopUpdateCheck.PerformClick()
+        Assert.True(Pump(AddressOf Idle, 10))
+        Gate.Set()
+        Assert.False(Main.mnuStop.Visible)
+        Assert.True(Main.mnuComics_CheckForUpdates.Enabled)
+        Assert.DoesNotContain(items, Function(i) i.ImageKey = Enumeration.ListviewItemImage.Checking.ToString)
+        SelectComic("Broken")
+        DownloadSelected()
+        Assert.Equal(Enumeration.ListviewItemImage.Fail.ToString, Item("Broken").ImageKey)
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuMarksShowInTheIconAndTheVersionsFile()
+        Start(Nothing)
+        SelectComic("Strips")
+        DownloadSelected()
+        Main.ctxComics_ToggleFavourite.PerformClick()
+        Main.ctxComics_Advanced_MarkAsUnreadDownloaded.PerformClick()
+        Assert.Equal(Enumeration.ListviewItemImage.FavouriteUpdatedDownloaded.ToString, Item("Strips").ImageKey)
+        Assert.Contains("<IsDownloadedNew>true</IsDownloadedNew>", File.ReadAllText(Common.Locations.File.ComicsVersions))
+
+        Main.ctxComics_Advanced_MarkAsRead.PerformClick()
+        Assert.Equal(Enumeration.ListviewItemImage.Favourite.ToString, Item("Strips").ImageKey)
+        Assert.DoesNotContain("IsDownloadedNew", File.ReadAllText(Common.Locations.File.ComicsVersions))
+        Assert.Contains("IsFavourite=""true""", File.ReadAllText(Common.Locations.File.ComicsVersions))
     End Sub
 
     <Fact>

@@ -92,6 +92,8 @@ Namespace Comics
           Try
             def.CheckForUpdate(Comic.Service)
           Catch ex As Exception
+            ' A request cut off by ForceStop keeps its connection, and later requests to the site wait for it.
+            If TypeOf ex Is ThreadAbortException Then Net.ServicePointManager.FindServicePoint(New Uri(def.LatestComicUrl)).CloseConnectionGroup(Nothing)
             Common.Logging.Add(Enumeration.LogType.Fatal, def.Name & ": update check failed: " & ex.Message)
           End Try
 
