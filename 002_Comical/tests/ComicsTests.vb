@@ -343,6 +343,22 @@ Public Class ComicsTests
     End Sub
 
     <Fact>
+    Public Sub ScheduledTimeRunsDownloadAllUnread()
+        ' This minute and the next, so the tick matches even when the minute turns.
+        Dim times As String = Date.Now.ToShortTimeString & "," & Date.Now.AddMinutes(1).ToShortTimeString
+        Start(Sub(s)
+                  s.ScheduledUpdates = True
+                  s.ScheduledUpdateTime = times
+              End Sub)
+        Assert.True(Main.tmrScheduledDownloading.Enabled)
+        Comic.Service.GetComicByName("Others").IsNew = True
+        Main.tmrScheduledDownloading.Interval = 200
+
+        Assert.True(Pump(Function() Strips("Others").Length > 0 AndAlso Idle()))
+        Assert.Equal({"others-img-5.png"}, Strips("Others"))
+    End Sub
+
+    <Fact>
     Public Sub ViewNextNewComicSelectsAndDownloadsIt()
         Start(Nothing)
         SelectComic("Broken")

@@ -118,6 +118,36 @@ Public Class HelpersTests
     End Sub
 
     <Fact>
+    Public Sub RemovingAVirtualComicDeletesACopysFolderAndOnlyALinksSection()
+        Start()
+        Dim elsewhere As String = Path.GetDirectoryName(Strip(Path.Combine(Root, "elsewhere"), "1.png"))
+        Helpers.INI.WriteString(Common.Locations.File.ComicsVirtual, "Linked", "Path", elsewhere)
+        Dim copied As String = Path.GetDirectoryName(Strip(Path.Combine(Common.Locations.Path.ComicsArchive, "Copied"), "1.png"))
+        Main.mnuComics_Definitions_Reload.PerformClick()
+
+        ' The question is answered Yes as the user would.
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   For Each question As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Text = "Remove Virtual Comic").ToArray
+                                       question.DialogResult = DialogResult.Yes
+                                   Next
+                               End Sub
+        timer.Start()
+        For Each name As String In {"Copied", "Linked"}
+            Main.lvwComics.SelectedItems.Clear()
+            Main.lvwComics.Items.Cast(Of ListViewItem).First(Function(i) i.Text = name).Selected = True
+            Main.ctxComics_Remove.PerformClick()
+            Pump(Function() True)
+        Next
+        timer.Dispose()
+
+        Assert.False(Directory.Exists(copied))
+        Assert.True(File.Exists(Path.Combine(elsewhere, "1.png")))
+        Assert.Empty(Helpers.INI.GetSectionNames(Common.Locations.File.ComicsVirtual))
+        Assert.Equal({"Others", "Strips"}, Listed().OrderBy(Function(n) n).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub DroppedCbrUnpacksIntoTheArchiveAndIsSelected()
         Start()
         Dim cbr As String = Path.Combine(Root, "Holiday Special.cbr")
