@@ -119,7 +119,8 @@ Namespace Comics
       If Not IsCheckingForUpdates Then Return
       StopPressed = True
 
-      For Each worker As Thread In Workers.ToArray
+      Dim aborted As Thread() = Workers.ToArray
+      For Each worker As Thread In aborted
         If worker.IsAlive AndAlso worker IsNot Thread.CurrentThread Then
           Try
             worker.Abort()
@@ -127,6 +128,16 @@ Namespace Comics
           End Try
         End If
       Next
+
+      ' A worker aborted before its Try block began never counts itself out, so the check is
+      ' finished for it once every worker has ended.
+      Dim ender As New Thread(Sub()
+                                For Each worker As Thread In aborted
+                                  worker.Join()
+                                Next
+                                If Interlocked.Exchange(RunningWorkers, 0) > 0 Then Finish()
+                              End Sub) With {.IsBackground = True}
+      ender.Start()
     End Sub
 
     Private Sub Finish()
