@@ -1,3 +1,4 @@
+Imports System.Net
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Comical
@@ -47,6 +48,29 @@ Friend Module ComicalWindow
             Thread.Sleep(20)
         Loop While Date.Now < until
         Return False
+    End Function
+
+    ''' <summary>
+    ''' Starts the listener on a free port of this machine, handing each request to serve, and
+    ''' returns its address.
+    ''' </summary>
+    Friend Function Listen(listener As HttpListener, serve As Action(Of HttpListenerContext)) As String
+        Dim address As String = "http://127.0.0.1:" & New Random().Next(20000, 40000) & "/"
+        listener.Prefixes.Add(address)
+        listener.Start()
+        Dim accept As AsyncCallback = Nothing
+        accept = Sub(result As IAsyncResult)
+                     Dim context As HttpListenerContext
+                     Try
+                         context = listener.EndGetContext(result)
+                         listener.BeginGetContext(accept, Nothing)
+                     Catch
+                         Return
+                     End Try
+                     serve(context)
+                 End Sub
+        listener.BeginGetContext(accept, Nothing)
+        Return address
     End Function
 
     Friend Sub DeleteFolder(root As String)

@@ -22,11 +22,7 @@ Public Class ComicsTests
     Private Main As Forms.Main
 
     Public Sub New()
-        Dim port As Integer = New Random().Next(20000, 40000)
-        Site = "http://127.0.0.1:" & port & "/"
-        Listener.Prefixes.Add(Site)
-        Listener.Start()
-        Listener.BeginGetContext(AddressOf Serve, Nothing)
+        Site = ComicalWindow.Listen(Listener, AddressOf Serve)
 
         Global.Comical.My.MySettings.Default("AuthorServerUrl") = Site
         Update.StopPressed = False
@@ -44,15 +40,7 @@ Public Class ComicsTests
 
 #Region "The comic website"
 
-    Private Sub Serve(result As IAsyncResult)
-        Dim context As HttpListenerContext
-        Try
-            context = Listener.EndGetContext(result)
-            Listener.BeginGetContext(AddressOf Serve, Nothing)
-        Catch
-            Return
-        End Try
-
+    Private Sub Serve(context As HttpListenerContext)
         Gate.WaitOne()
         Dim parts() As String = context.Request.Url.AbsolutePath.Trim("/"c).Split("/"c)
         Dim body As Byte() = New Byte() {}

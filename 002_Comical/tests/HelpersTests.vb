@@ -23,11 +23,7 @@ Public Class HelpersTests
     Private Main As Forms.Main
 
     Public Sub New()
-        Dim port As Integer = New Random().Next(20000, 40000)
-        Server = "http://127.0.0.1:" & port & "/"
-        Listener.Prefixes.Add(Server)
-        Listener.Start()
-        Listener.BeginGetContext(AddressOf Serve, Nothing)
+        Server = ComicalWindow.Listen(Listener, AddressOf Serve)
 
         Global.Comical.My.MySettings.Default("AuthorServerUrl") = Server
         Comic.CurrentComic = Nothing
@@ -43,15 +39,7 @@ Public Class HelpersTests
     ''' <summary>
     ''' The author's server: comical/version and comical/comics.xml, as the update check asks.
     ''' </summary>
-    Private Sub Serve(result As IAsyncResult)
-        Dim context As HttpListenerContext
-        Try
-            context = Listener.EndGetContext(result)
-            Listener.BeginGetContext(AddressOf Serve, Nothing)
-        Catch
-            Return
-        End Try
-
+    Private Sub Serve(context As HttpListenerContext)
         Dim body As Byte() = Nothing
         Select Case context.Request.Url.AbsolutePath
             Case "/comical/version" : body = Text.Encoding.UTF8.GetBytes(ServedVersion)
