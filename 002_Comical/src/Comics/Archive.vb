@@ -62,17 +62,9 @@ Namespace Comics
     End Sub
 
     Private Sub ScanFolder(path As String, isVirtualComic As Boolean, Optional refreshBrowser As Boolean = True)
-      Dim files As New List(Of String)
+      Dim files As List(Of String) = Helpers.Path.GetFiles(path, Utility.Imaging.SupportedFormats, True, SearchOption.AllDirectories)
 
-      If path IsNot Nothing AndAlso Directory.Exists(path) Then
-        Dim formats As New List(Of String)(Utility.Imaging.SupportedFormats.Split(";"c))
-        For Each file As String In Directory.GetFiles(path, "*", SearchOption.AllDirectories)
-          If formats.Contains(System.IO.Path.GetExtension(file).TrimStart("."c).ToLower) Then files.Add(file)
-        Next
-        files.Sort(StringComparer.OrdinalIgnoreCase)
-      End If
-
-      List = files
+      List = If(files, New List(Of String))
       Folder = path
       IsVirtual = isVirtualComic
       If Not List.Contains(Comic.CurrentFilename) Then Comic.CurrentFilename = Nothing

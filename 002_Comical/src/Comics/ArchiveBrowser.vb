@@ -36,13 +36,7 @@ Namespace Comics
       End Get
       Set(value As String)
         If Comic.CurrentComic Is Nothing Then Return
-        Dim version As VellaZa.Libraries.Comic.Version = Comic.Service.GetVersionByName(Comic.CurrentComic.Name)
-        If version Is Nothing Then
-          ' SaveVersions gives every definition its entry.
-          Comic.Service.SaveVersions()
-          version = Comic.Service.GetVersionByName(Comic.CurrentComic.Name)
-        End If
-
+        Dim version As VellaZa.Libraries.Comic.Version = Download.GetVersion(Comic.CurrentComic)
         version.BookmarkedStrip = If(value Is Nothing, Nothing, Path.GetFileName(value))
         Comic.Service.SaveVersions()
       End Set

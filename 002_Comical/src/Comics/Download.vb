@@ -196,11 +196,7 @@ Namespace Comics
         Return
       End If
 
-      ' Main sets the version's web page too, once this returns; it is set here first so the next
-      ' step starts from this strip.
-      Dim version As VellaZa.Libraries.Comic.Version = GetVersion(DirectCast(options.Item.Tag, Definition))
-      If version IsNot Nothing Then version.ComicWebVersion = options.ComicItem.DownloadedFrom
-
+      ' DownloadComic has set the version's web page to this strip, where the next step starts.
       Common.Forms.Main.BeginInvoke(Sub() Common.Forms.Main.mnuGoWebsitePrevious.PerformClick())
     End Sub
 
@@ -213,6 +209,13 @@ Namespace Comics
 
       Update.IsCatchingUp = False
       Update.StopPressed = False
+      EnableCategories()
+    End Sub
+
+    ''' <summary>
+    ''' Catching up or downloading all unread has ended: the category box takes choices again.
+    ''' </summary>
+    Private Sub EnableCategories()
       Comic.RunOnForm(Sub()
                         Common.Forms.Main.cboCategory.Enabled = True
                         If Not Update.IsCheckingForUpdates Then Common.Forms.Main.mnuStop.Visible = False
@@ -264,10 +267,7 @@ Namespace Comics
       Next
 
       Common.Gui.SetProgressDisplayPanel(False)
-      Comic.RunOnForm(Sub()
-                        Common.Forms.Main.cboCategory.Enabled = True
-                        If Not Update.IsCheckingForUpdates Then Common.Forms.Main.mnuStop.Visible = False
-                      End Sub)
+      EnableCategories()
       Common.Gui.SplashText("Download All Unread", count.ToString & " unread comic(s) downloaded.", Enumeration.SplashTextType.Success)
       Update.IsDownloadingAllUnread = False
       Update.StopPressed = False
@@ -286,7 +286,10 @@ Namespace Comics
       Return False
     End Function
 
-    Private Function GetVersion(def As Definition) As VellaZa.Libraries.Comic.Version
+    ''' <summary>
+    ''' The comic's entry in the versions, made first where it has none.
+    ''' </summary>
+    Friend Function GetVersion(def As Definition) As VellaZa.Libraries.Comic.Version
       Dim version As VellaZa.Libraries.Comic.Version = Comic.Service.GetVersionByName(def.Name)
       If version Is Nothing Then
         ' SaveVersions gives every definition its entry.
@@ -296,7 +299,7 @@ Namespace Comics
       Return version
     End Function
 
-    Private Sub SetItemImage(item As ListViewItem, image As Enumeration.ListviewItemImage)
+    Friend Sub SetItemImage(item As ListViewItem, image As Enumeration.ListviewItemImage)
       Comic.RunOnForm(Sub() item.ImageKey = image.ToString)
     End Sub
 

@@ -102,7 +102,7 @@ Namespace Comics
           End SyncLock
 
           If def.LastUpdateCheck = Date.MinValue AndAlso Not def.WithinCacheTimeout Then
-            Comic.RunOnForm(Sub() item.ImageKey = Enumeration.ListviewItemImage.Fail.ToString)
+            Download.SetItemImage(item, Enumeration.ListviewItemImage.Fail)
           Else
             Common.Gui.SetListviewItemImage(item, False)
           End If
