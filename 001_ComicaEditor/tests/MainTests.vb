@@ -59,9 +59,13 @@ Public Class MainTests
         Using main As Comica.Editor.Forms.Main = StartMain()
             Assert.Same(main, Comica.Editor.Common.Forms.Main)
             Assert.Equal(New String() {"Alpha", "Zeta"}, Listed(main))
+            main.lvwComics.Items(1).Selected = True
 
             main.cboSource.SelectedIndex = 1
             Assert.Equal(New String() {"Mine"}, Listed(main))
+            Assert.Equal("", main.txtComic_Name.Text & main.txtComic_Url.Text & main.txtComic_Publisher.Text)
+            main.lvwComics.Items(0).Selected = True
+            Assert.Equal("Mine", main.txtComic_Name.Text)
         End Using
     End Sub
 

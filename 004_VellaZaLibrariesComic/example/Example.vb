@@ -2,16 +2,25 @@
 ' checks every comic for a new strip, downloads the latest strip of one, steps to its previous and
 ' next strips, marks it read and saves the versions, printing what each step returned.
 ' mono VellaZa.Libraries.Comic.Example.exe Comics.xml ComicsUser.xml WORK-FOLDER [COMIC NAME]
-Module Example
-    Sub Main(args As String())
+' Exits with 1 when the definitions don't load, 2 when no comic has the name.
+Public Module Example
+    Function Main(args As String()) As Integer
         Dim work As String = args(2)
         Directory.CreateDirectory(work)
 
         Using comics As New Comics(args(0), args(1), Path.Combine(work, "ComicsVersions.xml"))
             AddHandler comics.DebugLog, Sub(logType, definition, data) Console.WriteLine("  log " & logType.ToString & ": " & definition.Name & ": " & data)
 
-            Console.WriteLine("Load: " & comics.Load())
+            Dim loaded As Boolean = comics.Load()
+            Console.WriteLine("Load: " & loaded)
+            If Not loaded Then Return 1
             Console.WriteLine("  " & comics.Database.Name & " version " & comics.Database.Version & ": " & comics.Database.Definitions.Count & " comics")
+            Dim name As String = If(args.Length > 3, args(3), comics.Database.Definitions(0).Name)
+            Dim comic As Definition = comics.GetComicByName(name)
+            If comic Is Nothing Then
+                Console.WriteLine("No comic is named " & name & ".")
+                Return 2
+            End If
             ' The download below looks the strip up again right after the check, so no cache; the strips stay in the work folder.
             comics.Settings.CacheDuration = 0
             comics.Settings.DeleteImageAfterDownload = False
@@ -22,7 +31,6 @@ Module Example
                 Console.WriteLine(String.Format("  {0,-18} custom={1,-5} new={2,-5} version={3}", definition.Name, definition.IsCustom, definition.IsNew, definition.Version))
             Next
 
-            Dim comic As Definition = comics.GetComicByName(If(args.Length > 3, args(3), comics.Database.Definitions(0).Name))
             Dim latest As Definition.ComicItem = comic.Download(Nothing, work)
             Show("Download " & comic.Name, latest)
             Console.WriteLine("  AlreadyExists=" & comic.AlreadyExists & ", IsNew=" & comic.IsNew)
@@ -38,7 +46,8 @@ Module Example
             comics.SaveVersions()
             Console.WriteLine("MarkAsRead, SaveVersions: IsNew=" & comic.IsNew & ", stored version " & comics.GetVersionByName(comic.Name).ComicVersion)
         End Using
-    End Sub
+        Return 0
+    End Function
 
     Private Sub Show(title As String, item As Definition.ComicItem)
         Console.WriteLine(title & ":")

@@ -49,6 +49,18 @@ Public Class ComicsTests
     End Sub
 
     <Fact>
+    Public Sub ExampleStopsOnAMissingFileAndOnAnUnknownName()
+        Dim user As String = WriteDatabase(Folder, "ComicsUser.xml", "<Definition Name=""A User"" />")
+        Dim output As New StringWriter(), console As TextWriter = System.Console.Out
+        System.Console.SetOut(output)
+        Assert.Equal(1, Example.Main({Path.Combine(Folder, "missing.xml"), user, Folder}))
+        Assert.Equal(2, Example.Main({user, user, Folder, "Nobody"}))
+        System.Console.SetOut(console)
+        Assert.StartsWith("Load: False" & Environment.NewLine & "Load: True", output.ToString())
+        Assert.EndsWith(Environment.NewLine & "No comic is named Nobody." & Environment.NewLine, output.ToString())
+    End Sub
+
+    <Fact>
     Public Sub SaveWritesTheMainDefinitionsWithoutTheUserOnesAndTheVersions()
         Using comics As Comics = LoadComics()
             comics.GetComicByName("B Comic").Version = "b-1.png"

@@ -46,6 +46,8 @@ Namespace Common
 
             ' Clearing first keeps a reload from duplicating entries.
             Forms.Main.lvwComics.Items.Clear()
+            ' Mono's Clear raises no SelectedIndexChanged, so the boxes are emptied here.
+            Forms.Main.SelectedDefinition = Nothing
 
             For Each itmComic In Forms.Main.Comics.Database.Definitions
                 itmComics = New ListViewItem(itmComic.Name)
