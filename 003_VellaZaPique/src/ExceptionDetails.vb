@@ -22,6 +22,8 @@ Public Class ExceptionDetails
         ' this calls the build-in initialization sub
         ' in the Designer.vb class:
         InitializeComponent()
+        ' mono's TextBox sets its own ContextMenu, which would win over ctxReport
+        Me.txtReport.ContextMenu = Nothing
 
         'save any arguments
         Me.PiqueHandler = Handler
@@ -388,12 +390,15 @@ Public Class ExceptionDetails
         End If
         '
         '
+        ' the error the window shows: the thread exception first, else the AppDomain one
+        Dim eException As Exception = If(Me.PiqueHandler.ThreadException?.Exception, Me.PiqueHandler.ThreadExceptionAppDomain)
+        '
         ' take the first two methods of the stack trace
         Dim iTrimChars() As Char = {" "c, ControlChars.Cr, ControlChars.Lf}
         ' Splitting on LF leaves a CR at the end of CRLF lines. iTrimChars removes it
         ' along with spaces. The first two frames feed the checksum together with name, version,
         ' message and comments, so the same crash with the same comments yields the same crc.
-        Dim sMethods() As String = Me.PiqueHandler.ThreadException.Exception.StackTrace.Split({ControlChars.Lf})
+        Dim sMethods() As String = eException.StackTrace.Split({ControlChars.Lf})
         '
         Dim sStackMethod1 As String = sMethods(0).Trim(iTrimChars)
         Dim sStackMethod2 As String = sMethods(1).Trim(iTrimChars)
@@ -403,19 +408,19 @@ Public Class ExceptionDetails
         '
         ' create checksum data from data provided
         sCheckSum = Utilities.Hashing.MD5HashString(Me.PiqueHandler.ApplicationName & Me.PiqueHandler.ApplicationVersion & _
-        Me.PiqueHandler.ThreadException.Exception.Message & sStackMethod1 & sStackMethod2 & sComments)
+        eException.Message & sStackMethod1 & sStackMethod2 & sComments)
         Dim sInnerMessage As String = ""
-        If Me.PiqueHandler.ThreadException.Exception.InnerException IsNot Nothing Then
-            sInnerMessage = Me.PiqueHandler.ThreadException.Exception.InnerException.Message
+        If eException.InnerException IsNot Nothing Then
+            sInnerMessage = eException.InnerException.Message
         End If
 
         '
         'build send data
         sPostBody = "apptitle=" & System.Web.HttpUtility.UrlEncode(Me.PiqueHandler.ApplicationName.Replace("&", ""))
         sPostBody &= "&appversion=" & System.Web.HttpUtility.UrlEncode(Me.PiqueHandler.ApplicationVersion.Replace("&", ""))
-        sPostBody &= "&appmessage=" & System.Web.HttpUtility.UrlEncode(Me.PiqueHandler.ThreadException.Exception.Message.Replace("&", "").Trim(iTrimChars))
+        sPostBody &= "&appmessage=" & System.Web.HttpUtility.UrlEncode(eException.Message.Replace("&", "").Trim(iTrimChars))
         sPostBody &= "&appinnermessage=" & System.Web.HttpUtility.UrlEncode(sInnerMessage.Replace("&", "").Trim(iTrimChars))
-        sPostBody &= "&appstacktrace=" & System.Web.HttpUtility.UrlEncode(Me.PiqueHandler.ThreadException.Exception.StackTrace.Replace("&", "").Trim(iTrimChars))
+        sPostBody &= "&appstacktrace=" & System.Web.HttpUtility.UrlEncode(eException.StackTrace.Replace("&", "").Trim(iTrimChars))
         sPostBody &= "&appother=" & System.Web.HttpUtility.UrlEncode(Me.PiqueHandler.OtherInformation.Replace("&", "").Trim(iTrimChars))
         sPostBody &= "&systeminfo=" & System.Web.HttpUtility.UrlEncode(Me.PiqueHandler.SystemInformation.Replace("&", "").Trim(iTrimChars))
         sPostBody &= "&cname=" & System.Web.HttpUtility.UrlEncode(My.Computer.Name.Replace("&", "").Trim(iTrimChars))

@@ -60,7 +60,8 @@ Public Class PiqueExceptionHandler
         Me.ThreadExceptionAppDomain = CType(e.ExceptionObject, Exception)
         'And share the pain with the user
         Me.Form = New ExceptionDetails(Me)
-        Me.Form.Show()
+        ' Modal: the throwing thread may have no message loop, and the process ends on return.
+        Me.Form.ShowDialog()
     End Sub
     'Disposal
     Private disposedValue As Boolean

@@ -48,7 +48,7 @@ Public Class ExceptionDetailsTests
         Dim queue As New Queue(Of DialogResult)(answers)
         Using timer As New Windows.Forms.Timer With {.Interval = 100}
             AddHandler timer.Tick, Sub()
-                                       For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList
+                                       For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso TypeOf f IsNot ExceptionDetails).ToList
                                            Captions.Add(box.Text)
                                            box.DialogResult = If(queue.Count > 0, queue.Dequeue, DialogResult.OK)
                                        Next
@@ -130,12 +130,34 @@ Public Class ExceptionDetailsTests
     End Sub
 
     <Fact>
+    Public Sub SendFromAppDomainErrorWindowPostsThatError()
+        Dim port As Integer, folder = Path.Combine(Path.GetTempPath, "pique-reports-" & Guid.NewGuid.ToString("N"))
+        Dim server = StartAuthorServer(folder, port), ex = Raise("Worker failed")
+        Using handler As New PiqueExceptionHandler("http://127.0.0.1:" & port & "/pique"), timer As New Windows.Forms.Timer With {.Enabled = True}
+            AddHandler timer.Tick, Sub()
+                                       timer.Stop()
+                                       Answering(AddressOf Find(Of Button)(Application.OpenForms.OfType(Of ExceptionDetails).Last, "cmdOkay").PerformClick, DialogResult.Yes)
+                                   End Sub
+            handler.OnThreadExceptionAppDomain(Nothing, New UnhandledExceptionEventArgs(ex, True))
+        End Using
+        server.Kill()
+        Dim report = File.ReadAllText(Path.Combine(folder, "pique-1.txt"))
+        Directory.Delete(folder, True)
+        Assert.Contains("appmessage=Worker failed" & vbLf, report)
+        Assert.Contains("appstacktrace=" & ex.StackTrace.Trim & vbLf, report)
+    End Sub
+
+    <Fact>
     Public Sub CopyPutsReportAndCommentsOnClipboard()
         Using form = Open(New PiqueExceptionHandler("http://127.0.0.1:1/pique"), Raise("Copied failure"))
             Find(Of TextBox)(form, "txtComments").Text = "Seen twice."
-            Find(Of TextBox)(form, "txtReport").ContextMenuStrip.Items(0).PerformClick()
+            Dim report = Find(Of TextBox)(form, "txtReport")
+            ' a right-click sends the report WM_CONTEXTMENU
+            GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(report, {Message.Create(report.Handle, &H7B, report.Handle, New IntPtr(-1))})
+            Assert.True(report.ContextMenuStrip.Visible)
+            report.ContextMenuStrip.Items(0).PerformClick()
             Dim text = Clipboard.GetText()
-            Assert.StartsWith(Find(Of TextBox)(form, "txtReport").Text, text)
+            Assert.StartsWith(report.Text, text)
             Assert.EndsWith("USER COMMENTS" & vbNewLine & "   Seen twice.", text)
         End Using
     End Sub
