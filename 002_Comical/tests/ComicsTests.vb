@@ -211,12 +211,14 @@ Public Class ComicsTests
         Start(Sub(s) s.CatchUpCount = 2)
         SelectComic("Strips")
         DownloadSelected()
-        ArchiveStrips("Strips", 2, 3)
+        ArchiveStrips("Strips", 1, 2)
+        Main.mnuComics_ForceStopUpdateCheck.PerformClick()
 
         Main.CatchUp()
         Assert.True(Pump(AddressOf Idle))
 
-        Assert.Equal({"strips-img-2.png", "strips-img-3.png", "strips-img-4.png", "strips-img-5.png"}, Strips("Strips"))
+        Assert.Equal({"strips-img-1.png", "strips-img-2.png", "strips-img-3.png", "strips-img-4.png", "strips-img-5.png"}, Strips("Strips"))
+        Assert.Equal("Catch-Up", Main.labHeader.Text)
         Assert.True(Main.cboCategory.Enabled)
     End Sub
 

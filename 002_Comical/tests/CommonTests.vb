@@ -97,6 +97,7 @@ Public Class CommonTests
     Public Sub SettingsChangedInTheGridAreClampedAppliedSavedAndReadBackOnTheNextStart()
         Start(Sub(s) s.ComicUpdateCheckInterval = 30)
         Assert.Equal(30 * 60000, Main.tmrComicUpdateCheck.Interval)
+        Main.Location = New Drawing.Point(60, 40)
 
         WithDialog(Of Forms.SettingsGrid)(AddressOf Common.Forms.ShowSettings,
             Sub(window)
@@ -116,6 +117,7 @@ Public Class CommonTests
         Assert.Equal(600, Common.Settings.Main.NetworkTimeout)
         Assert.Equal(0, Common.Settings.Main.ComicUpdateCheckInterval)
         Assert.Equal(200, Main.SplitContainer.SplitterDistance)
+        Assert.Equal(New Drawing.Point(60, 40), Main.Location)
     End Sub
 
     <Theory>
@@ -177,7 +179,8 @@ Public Class CommonTests
     <Fact>
     Public Sub SplashProgressStripAndAltTextShowFromAWorkerThread()
         Start()
-        Using strip As New Drawing.Bitmap(40, 20)
+        Using strip As New Drawing.Bitmap(40, 20, Drawing.Imaging.PixelFormat.Format24bppRgb)
+            strip.SetPixel(0, 0, Drawing.Color.Red)
             OnWorker(Sub()
                          Common.Gui.SplashText("Title", "one||two", Enumeration.SplashTextType.Fatal)
                          Common.Gui.SetProgressDisplayPanel(True, "Downloading")
@@ -194,6 +197,9 @@ Public Class CommonTests
             Assert.True(Main.graAltText.Visible)
             Assert.Equal("alt & text", Main.labAltText.Tag)
             Assert.Equal((Main.panelContainer.ClientSize.Width - 40) \ 2, Main.picComic.Left)
+            Assert.Equal(Drawing.Imaging.PixelFormat.Format32bppArgb, Main.picComic.Image.PixelFormat)
+            Main.mnuEdit_Rotation_FlipHorizontal.PerformClick()
+            Assert.Equal(Drawing.Color.Red.ToArgb, DirectCast(Main.picComic.Image, Drawing.Bitmap).GetPixel(39, 0).ToArgb)
 
             Main.mnuEdit_Rotation_Clockwise.PerformClick()
             Main.mnuEdit_Zoom_In.PerformClick()

@@ -147,8 +147,16 @@ Public Class HelpersTests
             End Using
         End Using
 
-        Dim drop As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {cbr}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
-        GetType(Forms.Main).GetMethod("lvwComics_DragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, New Object() {Main.lvwComics, drop})
+        Dim drop = Sub(file As String) GetType(Forms.Main).GetMethod("lvwComics_DragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main,
+                       New Object() {Main.lvwComics, New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)})
+        ' A broken archive shows its error, closed here, and leaves no comic.
+        File.WriteAllText(Path.Combine(Root, "Broken.cbr"), "not an archive")
+        Using closer As New Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.Close())
+            drop(Path.Combine(Root, "Broken.cbr"))
+        End Using
+        Assert.DoesNotContain("Broken", Listed())
+        drop(cbr)
         Pump(Function() True)
 
         Dim folder As String = Path.Combine(Common.Locations.Path.ComicsArchive, "Holiday Special")

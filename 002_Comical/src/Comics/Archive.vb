@@ -161,8 +161,9 @@ Namespace Comics
       If List.Count = 0 Then Return
       If index < 0 Then index = 0
       If index > List.Count - 1 Then index = List.Count - 1
-      Display(List(index))
+      ' The alt text bar goes first, so the strip is placed without it.
       Common.Gui.DisplayComicAltText(Nothing)
+      Display(List(index))
     End Sub
 
     ''' <summary>

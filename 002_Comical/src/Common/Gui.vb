@@ -196,7 +196,8 @@ Namespace Common
             With Forms.Main
                 If hasImage Then
                     .picComic.SizeMode = PictureBoxSizeMode.StretchImage
-                    .picComic.Image = comicItem.Image
+                    ' Mono paints nothing of a 24-bit image (JPEG strips); a 32-bit copy paints.
+                    .picComic.Image = If(comicItem.Image.PixelFormat = System.Drawing.Imaging.PixelFormat.Format24bppRgb, New Bitmap(comicItem.Image), comicItem.Image)
                     .picComic.Visible = True
                     .panelWelcome.Visible = False
                     .picComic.BringToFront()
@@ -262,6 +263,8 @@ Namespace Common
             If image Is Nothing Then Return
             If Marshalled(Sub() RotateFlipImage(image, rotateFlip)) Then Return
 
+            ' libgdiplus ignores a plain flip of an image already drawn; a clone flips.
+            image = DirectCast(image.Clone(), Image)
             image.RotateFlip(rotateFlip)
             Forms.Main.picComic.Image = image
             SetImagePosition()

@@ -76,7 +76,7 @@ Namespace Common
             Dim form As Global.Comical.Forms.Main = Forms.Main
             If form Is Nothing Then Return
 
-            If Not form.Visible AndAlso Not Main.MainWindow.IsEmpty Then
+            If form.IsStartingUp AndAlso Not Main.MainWindow.IsEmpty Then
                 ' Bounds that no longer touch any screen (a monitor removed) are ignored.
                 For Each display As Screen In Screen.AllScreens
                     If display.WorkingArea.IntersectsWith(Main.MainWindow) Then

@@ -123,7 +123,7 @@ Partial Friend Class Main
         End If
 
         ' These lines still read the old flag, so they must run before it is flipped: entering
-        ' full screen collapses the list panel and hides the title.
+        ' full screen collapses the list panel and shows the title.
         SplitContainer.Panel1Collapsed = Not Gui.IsFullscreen
         mnuComicTitle.Visible = Not Gui.IsFullscreen
         Gui.IsFullscreen = Not Gui.IsFullscreen

@@ -504,6 +504,7 @@ Partial Class Main
 
         cboCategory.Enabled = False
         Comics.Update.IsCatchingUp = True
+        Comics.Update.StopPressed = False
         ' The web version for the current comic is cleared, so the previous-strip walk starts
         ' again from the beginning. The category box is disabled here and is not re-enabled in
         ' this method.

@@ -217,6 +217,7 @@ Partial Friend Class Main
         Me.mnuStop.Visible = False
         Me.mnuArchiveIndicator.Alignment = ToolStripItemAlignment.Right
         Me.mnuComicTitle.Alignment = ToolStripItemAlignment.Right
+        Me.mnuComicTitle.Visible = False
         Me.mnuComics_ThisComic_CatchUp.Enabled = False
         '
         'panelMenu
@@ -358,7 +359,7 @@ Partial Friend Class Main
         '
         'Main
         '
-        Me.ClientSize = New Size(960, 640)
+        Me.ClientSize = New Size(1080, 640)
         Me.Controls.Add(Me.SplitContainer)
         Me.Controls.Add(Me.panelMenu)
         Me.Controls.Add(Me.graInformation)

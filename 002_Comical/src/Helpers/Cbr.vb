@@ -14,10 +14,10 @@ Namespace Helpers
             Dim directory As String = System.IO.Path.Combine(Common.Locations.Path.ComicsArchive, System.IO.Path.GetFileNameWithoutExtension(fileName))
 
             Try
-                VellaZa.Libraries.Comic.Utility.Path.Create(directory)
-
                 Dim options As New ExtractionOptions With {.ExtractFullPath = False, .Overwrite = True}
                 Using archive As IArchive = ArchiveFactory.Open(fileName)
+                    ' Made once the archive opens, so a broken one leaves no empty comic.
+                    VellaZa.Libraries.Comic.Utility.Path.Create(directory)
                     For Each entry As IArchiveEntry In archive.Entries
                         If Not entry.IsDirectory Then entry.WriteToDirectory(directory, options)
                     Next
