@@ -11,6 +11,8 @@ Public Class Comics : Implements IDisposable
 
     'Database objects
     Private ComicVersions As New List(Of Version)
+    'Main definitions that user comics of the same name replace while loaded
+    Private ReplacedDefinitions As New List(Of Definition)
 
     'Events
     Public Event CheckingForUpdateStarted(ByRef comics As Comics, ByRef comicDefinition As Definition)
@@ -164,6 +166,7 @@ Public Class Comics : Implements IDisposable
     ''' </summary>
     ''' <remarks></remarks>
     Public Function Load() As Boolean
+        ReplacedDefinitions.Clear()
         'Load the main database and the user's database
         Me.Database = File.Load(Of Database)(_definitionsFilename)
 
@@ -204,18 +207,18 @@ Public Class Comics : Implements IDisposable
         'This is so that they are not saved with the main Database
         RemoveUserComicsFromMainDatabase()
 
-        ' Custom comics are already removed here, so only main definitions are sorted and
-        ' written. SaveVersions below also sees only those.
+        ' Custom comics are already removed here and the main definitions they replaced are
+        ' back, so only main definitions are sorted and written.
         Me.Database.Definitions.Sort(ComicSorterObject)
 
         'Save the main database
         File.Save(Me.Database, _definitionsFilename)
 
-        'Save the version file
-        SaveVersions()
-
         'Re-add the user comics back into the main database
         IntegrateUserComicsIntoMainDatabase()
+
+        'Save the version file, the user comics' versions included
+        SaveVersions()
     End Sub
 
     ''' <summary>
@@ -294,12 +297,14 @@ Public Class Comics : Implements IDisposable
         'Add the user comics back into the main database
         Dim oldComicDefinition As Definition
         ' GetComicByName matches names ignoring case, so a user comic replaces a main comic
-        ' with the same name. With duplicate user names the last one stays. Running this again
-        ' after RemoveUserComicsFromMainDatabase adds no duplicates.
+        ' with the same name, which is kept aside until RemoveUserComicsFromMainDatabase puts it
+        ' back. With duplicate user names the last one stays. Running this again after
+        ' RemoveUserComicsFromMainDatabase adds no duplicates.
         For Each userComicDefinition In UserDatabase.Definitions
             oldComicDefinition = GetComicByName(userComicDefinition.Name)
             If oldComicDefinition IsNot Nothing Then
                 Database.Definitions.Remove(oldComicDefinition)
+                If Not oldComicDefinition.IsCustom Then ReplacedDefinitions.Add(oldComicDefinition)
             End If
 
             userComicDefinition.IsCustom = True
@@ -324,6 +329,10 @@ Public Class Comics : Implements IDisposable
                 Console.WriteLine("Removed: " & tempDefinition.Name)
             End If
         Next
+
+        'Put back the main definitions that the user comics replaced
+        Database.Definitions.AddRange(ReplacedDefinitions)
+        ReplacedDefinitions.Clear()
     End Sub
 
     ''' <summary>

@@ -412,9 +412,10 @@ Public Class Definition
 
             If searchComicItems.Count > 0 AndAlso Not searchComicItems Is Nothing Then
                 If searchComicItems.Count > 0 Then
-                    ' Only a positive number in ComicImageIndex selects a match here. Any other
-                    ' value falls through to the failure path below.
-                    If Val(Me._comicImageIndex) > 0 Then
+                    ' "first", "last" or a number from 0 selects a match here; Val gives 0 for the
+                    ' words. A negative number, or one past the last match, falls through to the
+                    ' failure path below.
+                    If Val(Me._comicImageIndex) >= 0 Then
                         Dim intIndex As Integer = Val(Me._comicImageIndex)
                         Dim selected As Definition.ComicItem = Nothing
 
@@ -431,12 +432,14 @@ Public Class Definition
                                 End If
                         End Select
 
-                        Me.Parent.RaiseEvent_DeveloperLog(DevelopersLogType.ImageFilesMatch, selected)
+                        If selected IsNot Nothing Then
+                            Me.Parent.RaiseEvent_DeveloperLog(DevelopersLogType.ImageFilesMatch, selected)
 
-                        selected.DownloadedFrom = useUrl
+                            selected.DownloadedFrom = useUrl
 
-                        Me._lastUpdateCheck = Date.Now
-                        Return selected
+                            Me._lastUpdateCheck = Date.Now
+                            Return selected
+                        End If
                     End If
                 End If
             End If
@@ -656,7 +659,7 @@ eFunction:
 
         If searchComicItems.Count > 0 AndAlso Not searchComicItems Is Nothing Then
             If searchComicItems.Count > 0 Then
-                If Val(Me._comicImageIndex) > 0 Then
+                If Val(Me._comicImageIndex) >= 0 Then
                     Dim intIndex As Integer = Val(Me._comicImageIndex)
                     Dim selected As Definition.ComicItem = Nothing
 
@@ -673,6 +676,7 @@ eFunction:
                             End If
                     End Select
 
+                    If selected Is Nothing Then Return Nothing
                     selected.DownloadedFrom = useUrl
                     Return selected
                 End If
@@ -771,7 +775,7 @@ eFunction:
 
         If searchComicItems.Count > 0 AndAlso Not searchComicItems Is Nothing Then
             If searchComicItems.Count > 0 Then
-                If Val(Me._comicImageIndex) > 0 Then
+                If Val(Me._comicImageIndex) >= 0 Then
                     Dim intIndex As Integer = Val(Me._comicImageIndex)
                     Dim selected As Definition.ComicItem = Nothing
 
@@ -788,6 +792,7 @@ eFunction:
                             End If
                     End Select
 
+                    If selected Is Nothing Then Return Nothing
                     selected.DownloadedFrom = useUrl
                     Return selected
                 End If
@@ -1218,10 +1223,9 @@ eFunction:
     End Sub
     ''' <summary>Deletes each of the strings in StripStrings from the <paramref name="url">url</paramref> argument.</summary>
     Private Function DoStripStrings(ByVal url As String) As String
-        ' Split keeps empty entries, and String.Replace throws ArgumentException for an empty
-        ' search string, so a trailing or doubled ";" in StripStrings makes this throw. Entries
-        ' are removed in list order.
-        Dim stripStrings() As String = Me._stripStrings.Split(New Char() {";"c})
+        ' Empty entries from a trailing or doubled ";" are dropped, as String.Replace throws
+        ' ArgumentException for an empty search string. Entries are removed in list order.
+        Dim stripStrings() As String = Me._stripStrings.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
         Dim returnUrl As String = url
 
         For Each stripString As String In stripStrings
@@ -1240,9 +1244,8 @@ eFunction:
 
         url = url.ToLower()
 
-        ' Split keeps empty entries, and every string contains "". A trailing or doubled ";" in
-        ' the list therefore makes every URL count as ignored.
-        Dim ignoredItems() As String = ignoreList.Split(New Char() {";"c})
+        ' Empty entries from a trailing or doubled ";" are dropped, as every string contains "".
+        Dim ignoredItems() As String = ignoreList.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
 
         For Each ignoredImage As String In ignoredItems
             If url.Contains(ignoredImage.ToLower()) Then Return True
@@ -1398,6 +1401,7 @@ eFunction:
             outStream = System.IO.File.Create(localFileName)
         Catch ex As Exception
             Me.Parent.RaiseEvent_DebugLog(LogType.Fatal, Me, "Error creating initial comic file: " & ex.Message)
+            webResponse.Close()
             ErrorMsg = ex.Message
             Return False
         End Try

@@ -68,13 +68,28 @@ Public Class ComicsTests
 
             comics.Save()
 
+            ' The main definition that a user comic replaces is saved too.
             Dim saved As Database = Utility.File.Load(Of Database)(comics.DefinitionsFilename)
-            Assert.Equal({"B Comic"}, saved.Definitions.Select(Function(d) d.Name))
+            Assert.Equal({"B Comic:", "Shared:main"}, saved.Definitions.Select(Function(d) d.Name & ":" & d.Notes))
             Dim versions As List(Of Version) = Utility.File.Load(Of List(Of Version))(comics.VersionsFilename)
-            Assert.Equal({"B Comic:b-1.png"}, versions.Select(Function(v) v.ComicName & ":" & v.ComicVersion))
+            Assert.Equal({"A User:a-1.png", "B Comic:b-1.png"}, versions.Select(Function(v) v.ComicName & ":" & v.ComicVersion))
             ' The user comics are back in the loaded database.
             Assert.Equal(3, comics.Database.Definitions.Count)
+            Assert.Equal("user", comics.GetComicByName("Shared").Notes)
+            comics.Save()
+            Assert.Equal(2, Utility.File.Load(Of Database)(comics.DefinitionsFilename).Definitions.Count)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub EntitiesEncodeEachCharacterOnceAndNetworkPathsKeepTheirLeadingSeparators()
+        Using comics As New Comics()
+            Assert.Equal("Tom &amp; Jerry&apos;s &lt;b&gt;", Utility.String.UrlEncode("Tom & Jerry's <b>"))
+            Assert.Equal("Tom & Jerry's <b>", Utility.String.UrlDecode("Tom &amp; Jerry&apos;s &lt;b&gt;"))
+        End Using
+        Dim separator As Char = Path.DirectorySeparatorChar
+        Assert.Equal(separator & separator & "server" & separator & "share" & separator, Utility.Path.AppendBackslash(separator & separator & "server" & separator & "share"))
+        Assert.Equal("a" & separator & "b" & separator, Utility.Path.AppendBackslash("a" & separator & separator & "b"))
     End Sub
 
     <Fact>

@@ -77,12 +77,18 @@ Public Class DefinitionTests
     Public Sub GetComicLatestUrlTakesTheFirstComicImageMatchOrTheOneAtComicImageIndex()
         Assert.Equal(Base & "strips/pixel/thumbs/2024-03-10.png", Latest("<Definition Name=""Pixel"" LatestComicUrl=""{0}pixel/"" ComicImage=""strips/pixel/"" />").ImageUrl)
         Assert.Equal(Base & "strips/pixel/2024-03-10.png", Latest("<Definition Name=""Pixel"" LatestComicUrl=""{0}pixel/"" ComicImage=""strips/pixel/"" ComicImageIndex=""1"" />").ImageUrl)
+        Assert.Equal(Base & "strips/pixel/thumbs/2024-03-10.png", Latest("<Definition Name=""Pixel"" LatestComicUrl=""{0}pixel/"" ComicImage=""strips/pixel/"" ComicImageIndex=""first"" />").ImageUrl)
+        Assert.Equal(Base & "strips/pixel/2024-03-10.png", Latest("<Definition Name=""Pixel"" LatestComicUrl=""{0}pixel/"" ComicImage=""strips/pixel/"" ComicImageIndex=""last"" />").ImageUrl)
+        ' An index past the matches finds nothing.
+        Assert.Null(Latest("<Definition Name=""Pixel"" LatestComicUrl=""{0}pixel/"" ComicImage=""strips/pixel/"" ComicImageIndex=""2"" />"))
     End Sub
 
     <Fact>
     Public Sub GetComicLatestUrlSkipsIgnoreImages()
         Assert.Equal(Base & "images/owls-logo.png", Latest("<Definition Name=""Owls"" LatestComicUrl=""{0}owls/"" ComicImage=""\.png$"" />").ImageUrl)
         Assert.Equal(Base & "strips/owls/2024-03-10.png", Latest("<Definition Name=""Owls"" LatestComicUrl=""{0}owls/"" ComicImage=""\.png$"" IgnoreImages=""/images/;/ads/"" />").ImageUrl)
+        ' Empty entries of the list ignore nothing.
+        Assert.Equal(Base & "strips/owls/2024-03-10.png", Latest("<Definition Name=""Owls"" LatestComicUrl=""{0}owls/"" ComicImage=""\.png$"" IgnoreImages=""/images/;;/ads/;"" />").ImageUrl)
     End Sub
 
     <Fact>
@@ -91,6 +97,7 @@ Public Class DefinitionTests
         Assert.Equal(Base & "moon/images/2024-03-08.png", moon.ImageUrl)
         Assert.Equal("Moon Garden: the joke of 2024-03-08", moon.TitleText)
         Assert.Equal(Base & "strips/robot/2024-03-10.png", Latest("<Definition Name=""Robot"" LatestComicUrl=""{0}robot/"" ComicImage=""strips/robot/"" StripStrings=""?size=full"" />").ImageUrl)
+        Assert.Equal(Base & "strips/robot/2024-03-10.png", Latest("<Definition Name=""Robot"" LatestComicUrl=""{0}robot/"" ComicImage=""strips/robot/"" StripStrings=""?size=full;"" />").ImageUrl)
     End Sub
 
     <Fact>
@@ -140,6 +147,12 @@ Public Class DefinitionTests
             previous = ferris.GetPreviousComicUrl(previous.DownloadedFrom)
             Assert.Equal(Base & "strips/ferris/2024-03-08.png", previous.ImageUrl)
             Assert.Equal(Base & "strips/ferris/2024-03-09.png", ferris.GetNextComicUrl(previous.DownloadedFrom).ImageUrl)
+        End Using
+
+        ' An index past the matches finds nothing either way.
+        Using comics As Comics = LoadComics("<Definition Name=""Pixel"" LatestComicUrl=""{0}pixel/"" ComicImage=""strips/pixel/"" ComicImageIndex=""2"" PreviousRedirectUrl=""nav=prev"" NextRedirectUrl=""nav=next"" />")
+            Assert.Null(comics.Database.Definitions(0).GetPreviousComicUrl())
+            Assert.Null(comics.Database.Definitions(0).GetNextComicUrl(Base & "pixel/2024-03-08.html"))
         End Using
     End Sub
 

@@ -44,7 +44,8 @@ Public Class Path
 
         If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then path = path & IO.Path.DirectorySeparatorChar
         ' Collapses doubled separators after appending; for example, "C:\a\\b" becomes "C:\a\b\".
-        Return path.Replace(IO.Path.DirectorySeparatorChar & IO.Path.DirectorySeparatorChar, IO.Path.DirectorySeparatorChar)
+        ' The first character is kept apart, so a network path's leading "\\" stays.
+        Return path.Substring(0, 1) & path.Substring(1).Replace(IO.Path.DirectorySeparatorChar & IO.Path.DirectorySeparatorChar, IO.Path.DirectorySeparatorChar)
 
     End Function
 
@@ -73,15 +74,15 @@ Public Class Path
 
         Dim backed As String = ""
         path = AppendBackslash(path)
-        Dim separator As String() = path.Split(IO.Path.DirectorySeparatorChar)
+        Dim separator As String() = path.Split(New Char() {IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
 
         If path.StartsWith(IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) Then
             backed = IO.Path.DirectorySeparatorChar
         End If
 
-        ' Drops the last segment: "C:\a\b" becomes "C:\a\b\", splits into "C:", "a", "b", "", and
-        ' the first two join to "C:\a\".
-        backed = backed & AppendBackslash(String.Join(IO.Path.DirectorySeparatorChar, separator, 0, separator.Length - 2))
+        ' Drops the last segment: "C:\a\b" becomes "C:\a\b\", splits into "C:", "a", "b", and the
+        ' first two join to "C:\a\".
+        backed = backed & AppendBackslash(String.Join(IO.Path.DirectorySeparatorChar, separator, 0, separator.Length - 1))
 
         Return backed
 

@@ -27,12 +27,13 @@ Public Class [String]
         HtmlEntities = New List(Of Entity)(32)
         ' UrlEncode and UrlDecode apply entries in list order, each replacement working on the
         ' output of the earlier ones, so reordering can change results. Several entries decode to
-        ' the same character, so decoding is many-to-one.
+        ' the same character, so decoding is many-to-one; UrlEncode uses the first entry for each
+        ' character, and UrlDecode decodes the ampersands last.
         HtmlEntities.Add(New Entity("&amp;", "&"))
         HtmlEntities.Add(New Entity("&lt;", "<"))
         HtmlEntities.Add(New Entity("&gt;", ">"))
         HtmlEntities.Add(New Entity("&quot;", """"))
-        HtmlEntities.Add(New Entity("&pos;", "'"))
+        HtmlEntities.Add(New Entity("&apos;", "'"))
         HtmlEntities.Add(New Entity("&lsquo;", "‘"))
         HtmlEntities.Add(New Entity("&rsquo;", "’"))
         HtmlEntities.Add(New Entity("&ldquo;", """"))
@@ -97,8 +98,10 @@ Public Class [String]
         If url.Length <= 3 Then Return url
 
         Dim entity As Entity
+        Dim encodedCharacters As New List(Of String)
         For Each entity In HtmlEntities
-            encoded = encoded.Replace(entity.Decoded, entity.Encoded)
+            If Not encodedCharacters.Contains(entity.Decoded) Then encoded = encoded.Replace(entity.Decoded, entity.Encoded)
+            encodedCharacters.Add(entity.Decoded)
         Next
 
         Return encoded
@@ -120,7 +123,11 @@ Public Class [String]
         Dim entity As Entity
         For Each entity In HtmlEntities
             ' Replace is ordinal and case-sensitive, so "&AMP;" is not decoded.
-            decoded = decoded.Replace(entity.Encoded, entity.Decoded)
+            If entity.Decoded <> "&" Then decoded = decoded.Replace(entity.Encoded, entity.Decoded)
+        Next
+        ' Ampersands last, so that an escaped entity such as "&amp;lt;" stays "&lt;".
+        For Each entity In HtmlEntities
+            If entity.Decoded = "&" Then decoded = decoded.Replace(entity.Encoded, entity.Decoded)
         Next
 
         Return decoded
