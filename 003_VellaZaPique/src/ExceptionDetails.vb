@@ -373,7 +373,7 @@ Public Class ExceptionDetails
 
             sComments = sComments.Trim
             'max length
-            If sComments.Length > 512 Then sComments = sComments.Substring(0, 511)
+            If sComments.Length > 512 Then sComments = sComments.Substring(0, 512)
         End If
         '
         ' clean email
@@ -386,7 +386,7 @@ Public Class ExceptionDetails
             sEmail = sEmail.Replace("UPDATE ", "")
             sEmail = sEmail.Trim
             'max length
-            If sEmail.Length > 256 Then sEmail = sEmail.Substring(0, 255)
+            If sEmail.Length > 256 Then sEmail = sEmail.Substring(0, 256)
         End If
         '
         '
@@ -476,8 +476,8 @@ Public Class ExceptionDetails
         '
         ' enable
         Me.cmdOkay.Enabled = True
-        Me.txtComments.Enabled = False
-        Me.txtEmail.Enabled = False
+        Me.txtComments.Enabled = True
+        Me.txtEmail.Enabled = True
     End Sub
 #End Region
 

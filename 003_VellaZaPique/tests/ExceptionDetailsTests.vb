@@ -100,9 +100,12 @@ Public Class ExceptionDetailsTests
 
     Private Sub Send(ByVal submissionURL As String, ByVal email As String)
         Using form = Open(New PiqueExceptionHandler(submissionURL, "Pique Tests", "1.0", "VellaZa"), Raise("Failed & stopped"))
-            Find(Of TextBox)(form, "txtComments").Text = "It broke while loading."
-            Find(Of TextBox)(form, "txtEmail").Text = email
+            Dim comments = Find(Of TextBox)(form, "txtComments"), emailBox = Find(Of TextBox)(form, "txtEmail")
+            comments.Text = "It broke while loading."
+            emailBox.Text = email
             Answering(AddressOf Find(Of Button)(form, "cmdOkay").PerformClick, DialogResult.Yes)
+            ' the fields locked while sending are open again
+            Assert.True(comments.Enabled AndAlso emailBox.Enabled)
         End Using
     End Sub
 

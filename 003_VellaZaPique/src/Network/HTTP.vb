@@ -26,9 +26,8 @@ Friend Class HTTP
         req.AllowAutoRedirect = True
         req.Method = "POST"
         req.Referer = Referrer
-        ' ContentLength counts characters, but StreamWriter writes UTF-8 bytes. The two match only
-        ' for ASCII bodies.
-        req.ContentLength = Data.Length
+        ' ContentLength counts the UTF-8 bytes that StreamWriter writes.
+        req.ContentLength = UTF8.GetByteCount(Data)
         req.ContentType = "application/x-www-form-urlencoded"
         ' The Referrer value is also sent as the user agent.
         req.UserAgent = req.Referer
@@ -56,6 +55,8 @@ Friend Class HTTP
         'Get the response to string
         If sr.Peek > 0 Then Ret = sr.ReadToEnd()
         If Ret Is Nothing Then Ret = ""
+        sr.Close()
+        resp.Close()
 
         Return Ret
     End Function
