@@ -306,6 +306,14 @@ Public Class ComicsTests
         Assert.Equal(Enumeration.ListviewItemImage.Favourite.ToString, Item("Strips").ImageKey)
         Assert.DoesNotContain("IsDownloadedNew", File.ReadAllText(Common.Locations.File.ComicsVersions))
         Assert.Contains("IsFavourite=""true""", File.ReadAllText(Common.Locations.File.ComicsVersions))
+
+        ' Remove Archive is offered only for a comic whose archive folder is there.
+        Dim opening = Sub() GetType(ToolStripDropDown).GetMethod("OnOpening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.ctxComics, {New System.ComponentModel.CancelEventArgs})
+        opening()
+        Assert.True(Main.ctxComics_Advanced_RemoveArchive.Enabled)
+        SelectComic("Others")
+        opening()
+        Assert.False(Main.ctxComics_Advanced_RemoveArchive.Enabled)
     End Sub
 
     <Fact>

@@ -104,6 +104,12 @@ Public Class CommonTests
                 Dim settings As Object = window.grdSettings.SelectedObject
                 TypeDescriptor.GetProperties(settings)("NetworkTimeout").SetValue(settings, 5000)
                 TypeDescriptor.GetProperties(settings)("ComicUpdateCheckInterval").SetValue(settings, 0)
+                ' the archive folder resets to the profile's, which the grid shows as the default
+                Dim archivePath As PropertyDescriptor = TypeDescriptor.GetProperties(settings)("ArchivePath")
+                archivePath.SetValue(settings, Root)
+                archivePath.ResetValue(settings)
+                Assert.Equal(Common.Locations.Path.ComicsArchive, archivePath.GetValue(settings))
+                Assert.False(archivePath.ShouldSerializeValue(settings))
             End Sub)
 
         Assert.Equal(600, Common.Settings.Main.NetworkTimeout)
@@ -209,6 +215,17 @@ Public Class CommonTests
             Common.Gui.SplashText(Nothing, Nothing, Enumeration.SplashTextType.Hide)
             Assert.True(Main.panelWelcome.Visible)
             Assert.False(Main.graInformation.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WheelScrollsALargeStripDownAndKeepsItsHorizontalOffset()
+        Start()
+        Using strip As New Drawing.Bitmap(3000, 3000)
+            Common.Gui.SetComicImage(New Definition.ComicItem With {.Image = strip})
+            Main.panelContainer.AutoScrollPosition = New Drawing.Point(500, 0)
+            GetType(Control).GetMethod("OnMouseWheel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main.picComic, {New MouseEventArgs(MouseButtons.None, 0, 0, 0, -120)})
+            Assert.Equal(New Drawing.Point(-500, -120), Main.panelContainer.AutoScrollPosition)
         End Using
     End Sub
 

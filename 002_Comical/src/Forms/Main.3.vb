@@ -251,9 +251,10 @@ Partial Friend Class Main
 	Private Sub picComic_DoubleClick(sender As Object, e As EventArgs) Handles picComic.DoubleClick
 
 		' A zero Y offset means the view is at the top. Setting Y to the image height scrolls as
-		' far down as the panel allows; otherwise it returns to the top.
+		' far down as the panel allows, keeping the horizontal offset (read back negative);
+		' otherwise it returns to the top.
 		If Me.panelContainer.AutoScrollPosition.Y = 0 Then
-			Me.panelContainer.AutoScrollPosition = New Point(Me.panelContainer.AutoScrollPosition.X, Me.picComic.Height)
+			Me.panelContainer.AutoScrollPosition = New Point(-Me.panelContainer.AutoScrollPosition.X, Me.picComic.Height)
 		Else
 			Me.panelContainer.AutoScrollPosition = Point.Empty
 		End If

@@ -18,9 +18,9 @@ Namespace Forms
 
     Private Sub picComic_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picComic.MouseWheel
       ' AutoScrollPosition reads back as negative offsets but is set with positive ones, hence the
-      ' negation. Example: scrolled 300 down, the getter gives -300; a wheel-up Delta of 120 gives
-      ' -(-300 + 120) = 180, so the view moves up by 120.
-      panelContainer.AutoScrollPosition = New Point(panelContainer.AutoScrollPosition.X, -(panelContainer.AutoScrollPosition.Y + e.Delta))
+      ' negations. Example: scrolled 300 down, the getter gives -300; a wheel-up Delta of 120 gives
+      ' -(-300 + 120) = 180, so the view moves up by 120 and keeps its horizontal offset.
+      panelContainer.AutoScrollPosition = New Point(-panelContainer.AutoScrollPosition.X, -(panelContainer.AutoScrollPosition.Y + e.Delta))
     End Sub
 
     Private Sub tmrSelectedIndexChanged_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrSelectedIndexChanged.Tick

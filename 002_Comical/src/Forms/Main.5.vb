@@ -304,6 +304,7 @@ Partial Friend Class Main
         ' or the item is virtual.
         Dim isDownloadedNew As Boolean = True
         Dim isVirtual As Boolean
+        Dim hasArchive As Boolean
         If validComic Then
             With lvwComics.SelectedItems(0)
                 ' A tag that is not a definition marks a virtual comic, which only supports
@@ -338,7 +339,7 @@ Partial Friend Class Main
 
                         ' The archive folder is the archive path joined with the comic's
                         ' OS-friendly name.
-                        ctxComics_Advanced_RemoveArchive.Enabled = Helpers.Path.DirectoryExists(System.IO.Path.Combine(Common.Settings.Main.ArchivePath, .NameOsFriendly))
+                        hasArchive = Helpers.Path.DirectoryExists(System.IO.Path.Combine(Common.Settings.Main.ArchivePath, .NameOsFriendly))
                     End With
                 Else
                     ctxComics_ToggleFavourite.Text = "Mark as " & Gui.Word_FavouriteInitialCap
@@ -360,7 +361,7 @@ Partial Friend Class Main
         ctxComics_Advanced_CopyForumDefinitionToClipboard.Enabled = validComic
         ctxComics_Advanced_MarkAsRead.Enabled = isNew
         ctxComics_Advanced_MarkAsUnreadDownloaded.Enabled = Not isDownloadedNew
-        ctxComics_Advanced_RemoveArchive.Enabled = validComic
+        ctxComics_Advanced_RemoveArchive.Enabled = hasArchive
         ctxComics_Report_NotWorking.Enabled = validComic
         ctxComics_Report_Ended.Enabled = validComic
     End Sub

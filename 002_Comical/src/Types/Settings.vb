@@ -447,7 +447,7 @@ Namespace Types
             End Set
         End Property
 
-        <Browsable(True), DefaultValue(""),
+        <Browsable(True),
          Category("Archival"),
          Description("The location of the comic archive. Default is " +
                      "<your_profile>\Comical\Archive.")>
@@ -459,6 +459,18 @@ Namespace Types
                 _archivePath = value
             End Set
         End Property
+
+        ''' <summary>
+        ''' The default archive folder is known only at run time, so the settings grid resets and
+        ''' compares ArchivePath through these two instead of a DefaultValue.
+        ''' </summary>
+        Private Function ShouldSerializeArchivePath() As Boolean
+            Return _archivePath <> Common.Locations.Path.ComicsArchive
+        End Function
+
+        Private Sub ResetArchivePath()
+            _archivePath = Common.Locations.Path.ComicsArchive
+        End Sub
 
         <Browsable(False), DefaultValue(False),
          Category("Archival"),
