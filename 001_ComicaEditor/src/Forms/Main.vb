@@ -1,6 +1,3 @@
-Imports Comica.Editor.Forms.Main
-Imports System.ComponentModel
-
 Namespace Forms
     Partial Friend Class Main
         Private _selectedDefinition As VellaZa.Libraries.Comic.Definition
