@@ -49,7 +49,7 @@ Public Class ExceptionDetails
 #Region " Enable state of controls "
         '
         ' the submission url must exist
-        Dim i As String = ""
+        Dim sTxt As String = ""
         ' This is shown in the OTHER INFORMATION section when the handler's OtherInformation is
         ' empty.
         Dim sOtherInformation As String = "None."
@@ -80,11 +80,11 @@ Public Class ExceptionDetails
         ' set all labels, checks and text-boxes with the correct
         ' information; first go through the text-body which describes
         ' what is happening
-        i = "An error seems to have occurred within " & sApplicationName & ". Below is information "
-        i &= "on what happened; please send this information to us at " & sApplicationCompany & " so "
-        i &= "we can try to prevent this happening in the future. Please accept our apologies for this inconvience."
+        sTxt = "An error seems to have occurred within " & sApplicationName & ". Below is information "
+        sTxt &= "on what happened; please send this information to us at " & sApplicationCompany & " so "
+        sTxt &= "we can try to prevent this happening in the future. Please accept our apologies for this inconvience."
 
-        Me.labBody.Text = i
+        Me.labBody.Text = sTxt
 
         ' set options on whether to send etc
         Me.chkReportError.Checked = Me.PiqueHandler.PrecheckSubmitError
@@ -96,20 +96,20 @@ Public Class ExceptionDetails
 #Region " Exception & Program Information "
         '
         ' do exception log
-        i = "EXCEPTION MESSAGE" & vbNewLine
+        sTxt = "EXCEPTION MESSAGE" & vbNewLine
         ' The WinForms thread exception takes priority. The AppDomain exception is used only when
         ' there is none.
         If Me.PiqueHandler.ThreadException IsNot Nothing _
             AndAlso Me.PiqueHandler.ThreadException.Exception IsNot Nothing _
             Then
-            i &= "   " & Me.PiqueHandler.ThreadException.Exception.Message & vbNewLine & vbNewLine
+            sTxt &= "   " & Me.PiqueHandler.ThreadException.Exception.Message & vbNewLine & vbNewLine
         ElseIf Me.PiqueHandler.ThreadExceptionAppDomain IsNot Nothing Then
             '
             ' perhaps the same
-            i &= "   " & Me.PiqueHandler.ThreadExceptionAppDomain.Message & vbNewLine & vbNewLine
+            sTxt &= "   " & Me.PiqueHandler.ThreadExceptionAppDomain.Message & vbNewLine & vbNewLine
         Else
             ' else couldnt find
-            i &= "   Could not obtain exception message." & vbNewLine & vbNewLine
+            sTxt &= "   Could not obtain exception message." & vbNewLine & vbNewLine
 
         End If
         '
@@ -124,8 +124,8 @@ Public Class ExceptionDetails
             ' rather than the outer one. The outer message still heads the report.
             If Me.PiqueHandler.ThreadException.Exception IsNot Nothing Then
                 If Me.PiqueHandler.ThreadException.Exception.InnerException IsNot Nothing Then
-                    i &= "INNER EXCEPTION MESSAGE" & vbNewLine
-                    i &= "   " & Me.PiqueHandler.ThreadException.Exception.InnerException.Message & vbNewLine & vbNewLine
+                    sTxt &= "INNER EXCEPTION MESSAGE" & vbNewLine
+                    sTxt &= "   " & Me.PiqueHandler.ThreadException.Exception.InnerException.Message & vbNewLine & vbNewLine
                     sSource = Me.PiqueHandler.ThreadException.Exception.InnerException.Source
                     sTargetSite = Me.PiqueHandler.ThreadException.Exception.InnerException.TargetSite.Name
                     sStacktrace = Me.PiqueHandler.ThreadException.Exception.InnerException.StackTrace
@@ -139,8 +139,8 @@ Public Class ExceptionDetails
         ElseIf Me.PiqueHandler.ThreadExceptionAppDomain IsNot Nothing Then
 
             If Me.PiqueHandler.ThreadExceptionAppDomain.InnerException IsNot Nothing Then
-                i &= "INNER EXCEPTION MESSAGE" & vbNewLine
-                i &= "   " & Me.PiqueHandler.ThreadExceptionAppDomain.InnerException.Message & vbNewLine & vbNewLine
+                sTxt &= "INNER EXCEPTION MESSAGE" & vbNewLine
+                sTxt &= "   " & Me.PiqueHandler.ThreadExceptionAppDomain.InnerException.Message & vbNewLine & vbNewLine
                 sSource = Me.PiqueHandler.ThreadExceptionAppDomain.InnerException.Source
                 sTargetSite = Me.PiqueHandler.ThreadExceptionAppDomain.InnerException.TargetSite.Name
                 sStacktrace = Me.PiqueHandler.ThreadExceptionAppDomain.InnerException.StackTrace
@@ -152,16 +152,16 @@ Public Class ExceptionDetails
         End If
         '
         ' build log
-        i &= "EXCEPTION INFORMATION" & vbNewLine
-        i &= "   Source: " & sSource & vbNewLine
-        i &= "   TargetSite: " & sTargetSite & vbNewLine & vbNewLine
-        i &= "EXCEPTION STACKTRACE" & vbNewLine
-        i &= "" & sStacktrace & vbNewLine & vbNewLine
-        i &= "OTHER INFORMATION" & vbNewLine
-        i &= "   " & sOtherInformation & vbNewLine & vbNewLine
+        sTxt &= "EXCEPTION INFORMATION" & vbNewLine
+        sTxt &= "   Source: " & sSource & vbNewLine
+        sTxt &= "   TargetSite: " & sTargetSite & vbNewLine & vbNewLine
+        sTxt &= "EXCEPTION STACKTRACE" & vbNewLine
+        sTxt &= "" & sStacktrace & vbNewLine & vbNewLine
+        sTxt &= "OTHER INFORMATION" & vbNewLine
+        sTxt &= "   " & sOtherInformation & vbNewLine & vbNewLine
         '
         ' log more information
-        i &= "SYSTEM INFORMATION" & vbNewLine
+        sTxt &= "SYSTEM INFORMATION" & vbNewLine
         '
         ' find if administrator
         Dim sIsAdministrator As String = "Unknown"
@@ -210,12 +210,12 @@ Public Class ExceptionDetails
         Me.PiqueHandler.SystemInformation &= "   Working Set: " & Format(((Environment.WorkingSet \ 1024 \ 1024) + 1), "###,###,##0") & "MB"
         '
         ' add to log
-        i &= Me.PiqueHandler.SystemInformation
+        sTxt &= Me.PiqueHandler.SystemInformation
 #End Region
 
         '
         ' load text into the content tabs
-        Me.txtReport.Text = i
+        Me.txtReport.Text = sTxt
 
         ' if we have a user invoked error, disable status checks
         If Me.PiqueHandler.ThreadException IsNot Nothing _
