@@ -17,7 +17,6 @@ Friend Class HTTP
         Dim resp As HttpWebResponse
         Dim sr As StreamReader
         Dim Ret As String = ""
-        Dim Data As String = request
 
         'Create our request object
         req = HttpWebRequest.Create(server)
@@ -27,7 +26,7 @@ Friend Class HTTP
         req.Method = "POST"
         req.Referer = Referrer
         ' ContentLength counts the UTF-8 bytes that StreamWriter writes.
-        req.ContentLength = UTF8.GetByteCount(Data)
+        req.ContentLength = UTF8.GetByteCount(request)
         req.ContentType = "application/x-www-form-urlencoded"
         ' The Referrer value is also sent as the user agent.
         req.UserAgent = req.Referer
@@ -36,7 +35,7 @@ Friend Class HTTP
         RStream = Nothing
         Try
             RStream = New StreamWriter(req.GetRequestStream)
-            RStream.Write(Data)
+            RStream.Write(request)
         Catch ex As Exception
             If RStream IsNot Nothing Then RStream.Close()
             ' Write failures come back as text, not an exception. GetResponse below can still
