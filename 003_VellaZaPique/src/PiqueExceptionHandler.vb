@@ -1,9 +1,5 @@
 Option Explicit On
 Imports System.Threading
-Imports System.Drawing
-Imports System.Windows.Forms
-Imports System.Security.Cryptography
-Imports VellaZa.Pique.Enumerations
 
 ''' <summary>
 ''' Receives unhandled errors and shows them in an ExceptionDetails window. It also holds the

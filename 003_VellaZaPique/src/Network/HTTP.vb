@@ -1,7 +1,6 @@
 Option Explicit On
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Text.Encoding
 
 Namespace Network

@@ -1,6 +1,5 @@
 Option Explicit On
 Imports System.Text
-Imports System.Security.Cryptography
 
 Namespace Utilities
 Friend Class Hashing
