@@ -1079,9 +1079,9 @@ eFunction:
             Next i
         End If
 
-        Dim href1 As New Uri(url)
+        Dim pageUri As New Uri(url)
 
-        If href1.Query.Length > 0 Then url = url.Replace(href1.Query, "")
+        If pageUri.Query.Length > 0 Then url = url.Replace(pageUri.Query, "")
 
         If url.LastIndexOf("/"c) > 10 Then
             Select Case True
@@ -1114,9 +1114,9 @@ eFunction:
 
         If href.Value.StartsWith("mailto:") Then Exit Sub
 
-        If href1.Query.Length > 0 Then url = url.Replace(href1.Query, "")
+        If pageUri.Query.Length > 0 Then url = url.Replace(pageUri.Query, "")
         ' A path starting with the scheme is an absolute path and can be used as is.
-        If path.StartsWith(href1.Scheme) = True Then
+        If path.StartsWith(pageUri.Scheme) = True Then
             url = path
         Else
             ' Otherwise append the link's path to the base URL.
@@ -1126,12 +1126,12 @@ eFunction:
             ElseIf path.StartsWith("/") = True Then
                 ' A root-relative path replaces the whole path of the page, keeping only its
                 ' scheme, host and port.
-                url = href1.Scheme & Uri.SchemeDelimiter & href1.Authority & path
+                url = pageUri.Scheme & Uri.SchemeDelimiter & pageUri.Authority & path
             ElseIf path.StartsWith("/") Then
                 If path.StartsWith("/") Then
-                    url = href1.Scheme & Uri.SchemeDelimiter & href1.Host & path
+                    url = pageUri.Scheme & Uri.SchemeDelimiter & pageUri.Host & path
                 Else
-                    url = href1.Scheme & Uri.SchemeDelimiter & href1.Host & "/" & path
+                    url = pageUri.Scheme & Uri.SchemeDelimiter & pageUri.Host & "/" & path
                 End If
             Else
                 url &= path
@@ -1176,9 +1176,9 @@ eFunction:
         ' <link> elements are skipped, so stylesheets and icons never become redirect candidates.
         If name = "href" AndAlso node.Name = "link" Then Exit Sub
 
-        Dim href1 As New Uri(url)
+        Dim pageUri As New Uri(url)
 
-        If href1.Query.Length > 0 Then url = url.Replace(href1.Query, "")
+        If pageUri.Query.Length > 0 Then url = url.Replace(pageUri.Query, "")
 
         If url.LastIndexOf("/"c) > 10 Then
             Select Case True
@@ -1191,13 +1191,13 @@ eFunction:
 
         If path.StartsWith("./") Then path = path.Substring(1)
 
-        If path.StartsWith(href1.Scheme) Then
+        If path.StartsWith(pageUri.Scheme) Then
             url = path
         Else
             If Not url.EndsWith("/") AndAlso Not path.StartsWith("/") Then
                 url &= "/" & path
             ElseIf path.StartsWith("/") Then
-                url = href1.Scheme & Uri.SchemeDelimiter & href1.Authority & path
+                url = pageUri.Scheme & Uri.SchemeDelimiter & pageUri.Authority & path
             ElseIf url.EndsWith("/") AndAlso path.StartsWith("/") Then
                 url &= path.Substring(1)
             Else
