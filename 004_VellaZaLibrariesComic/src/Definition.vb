@@ -496,9 +496,9 @@ eFunction:
 
         ' The file name is the lower-cased name without spaces, a dash, then the version string.
         ' For "The Zone" the prefix is "thezone-" before ValidateFileName.
-        Dim filePartExtension As String = Utility.File.ValidateFileName(Me._name.Replace(" ", "").ToLower) & "-"
+        Dim fileNamePrefix As String = Utility.File.ValidateFileName(Me._name.Replace(" ", "").ToLower) & "-"
 
-        versionPath = filePartExtension & versionPath
+        versionPath = fileNamePrefix & versionPath
         versionPath = IO.Path.Combine(destinationPath, versionPath)
         versionPath = IO.Path.ChangeExtension(versionPath, Utility.Imaging.GetImageFormatExtension(versionPath))
 
