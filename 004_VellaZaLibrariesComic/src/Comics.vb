@@ -277,9 +277,9 @@ Public Class Comics : Implements IDisposable
                 Dim _anInstance As Object = _settingsSectionType.InvokeMember("Section", Reflection.BindingFlags.Static Or Reflection.BindingFlags.GetProperty Or Reflection.BindingFlags.NonPublic, Nothing, Nothing, New Object() {})
                 If _anInstance IsNot Nothing Then
                     'Locate the private bool field that tells the framework if unsafe header parsing is allowed
-                    Dim _fieldIf As Reflection.FieldInfo = _settingsSectionType.GetField("useUnsafeHeaderParsing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                    If _fieldIf IsNot Nothing Then
-                        _fieldIf.SetValue(_anInstance, True)
+                    Dim _fieldInfo As Reflection.FieldInfo = _settingsSectionType.GetField("useUnsafeHeaderParsing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    If _fieldInfo IsNot Nothing Then
+                        _fieldInfo.SetValue(_anInstance, True)
                         Return True
                     End If
                 End If
