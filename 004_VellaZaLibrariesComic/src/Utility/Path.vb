@@ -62,8 +62,8 @@ Public Class Path
         End If
 
         If path.IndexOf(directorySeperator) <> -1 Then
-            Dim sep As String() = path.Split(directorySeperator)
-            Return sep(sep.Length - 1)
+            Dim segments As String() = path.Split(directorySeperator)
+            Return segments(segments.Length - 1)
         Else
             Return path
         End If
@@ -74,7 +74,7 @@ Public Class Path
 
         Dim backed As String = ""
         path = AppendBackslash(path)
-        Dim separator As String() = path.Split(New Char() {IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
+        Dim segments As String() = path.Split(New Char() {IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
 
         If path.StartsWith(IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) Then
             backed = IO.Path.DirectorySeparatorChar
@@ -82,7 +82,7 @@ Public Class Path
 
         ' Drops the last segment: "C:\a\b" becomes "C:\a\b\", splits into "C:", "a", "b", and the
         ' first two join to "C:\a\".
-        backed = backed & AppendBackslash(String.Join(IO.Path.DirectorySeparatorChar, separator, 0, separator.Length - 1))
+        backed = backed & AppendBackslash(String.Join(IO.Path.DirectorySeparatorChar, segments, 0, segments.Length - 1))
 
         Return backed
 
