@@ -1,6 +1,0 @@
-Namespace Forms
-Partial Friend Class Main
-    Inherits System.Windows.Forms.Form
-
-End Class
-End Namespace
