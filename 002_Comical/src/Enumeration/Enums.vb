@@ -1,5 +1,4 @@
 Option Strict On
-Imports VellaZa.Suite.Controls
 
 Namespace Enumeration
 
