@@ -1,6 +1,4 @@
-Imports VellaZa.Comic
 Imports VellaZa.Suite.Controls
-Imports VellaZa.Update
 
 Namespace Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>

@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports System.Drawing.Design
-Imports VellaZa.Comic
 Imports VellaZa.Pique
 Imports VellaZa.Suite.Controls
 
