@@ -228,13 +228,13 @@ Partial Class Main
                     If Comic.Data.Contains("*") Then IsValidEntry = True
 
                 Case Enumeration.ComicsCategory.RatingEveryone
-                    If Comic.Rating = Comic.Rating.Everyone Then IsValidEntry = True
+                    If Comic.Rating = Rating.Everyone Then IsValidEntry = True
 
                 Case Enumeration.ComicsCategory.RatingTeen
-                    If Comic.Rating = Comic.Rating.Teen Then IsValidEntry = True
+                    If Comic.Rating = Rating.Teen Then IsValidEntry = True
 
                 Case Enumeration.ComicsCategory.RatingAdult
-                    If Comic.Rating = Comic.Rating.Adult Then IsValidEntry = True
+                    If Comic.Rating = Rating.Adult Then IsValidEntry = True
             End Select
 
             If IsValidEntry Then
