@@ -103,7 +103,7 @@ Partial Class Main
         End If
     End Sub
 
-    Private c As Integer
+    Private CurrentSystrayIcon As Enumeration.SystrayIcon
     ''' <summary>
     ''' The timer switches itself off on every tick, so each enabling gives exactly one icon change.
     ''' </summary>
@@ -114,15 +114,15 @@ Partial Class Main
             Return
         End If
 
-        ' c alternates between 0 and 1 on each tick, so successive ticks flip between two tray
-        ' icons.
-        If c = 0 Then
-            c = 1
+        ' CurrentSystrayIcon alternates between Comical and ComicalNew on each tick, so successive
+        ' ticks flip between two tray icons.
+        If CurrentSystrayIcon = Enumeration.SystrayIcon.Comical Then
+            CurrentSystrayIcon = Enumeration.SystrayIcon.ComicalNew
         Else
-            c = 0
+            CurrentSystrayIcon = Enumeration.SystrayIcon.Comical
         End If
 
-        Common.Gui.DisplaySystrayIcon(c, True)
+        Common.Gui.DisplaySystrayIcon(CurrentSystrayIcon, True)
     End Sub
 
     Private Sub tmrScheduledDownloading_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrScheduledDownloading.Tick
