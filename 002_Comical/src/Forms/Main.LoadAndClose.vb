@@ -215,37 +215,37 @@ Partial Friend Class Main
 			Return
 		End If
 
-		Dim cat As Integer = 0
+		Dim category As ComicsCategory = ComicsCategory.AllComics
 
-		' The number is picked by the item's lower-cased text, so an unlisted text silently maps
+		' The category is picked by the item's lower-cased text, so an unlisted text silently maps
 		' to 0, the all-comics category. Values 5 and 7 are never produced.
 		Select Case current.Text.ToLower
 			Case "all comics"
-				cat = 0
+				category = ComicsCategory.AllComics
 			Case "default comics"
-				cat = 1
+				category = ComicsCategory.DefaultComics
 			Case "my comics"
-				cat = 2
+				category = ComicsCategory.MyComics
 			Case "my favourite comics", "my favorite comics"
-				cat = 3
+				category = ComicsCategory.MyFavouriteComics
 			Case "imported comics"
-				cat = 4
+				category = ComicsCategory.VirtualComics
 			Case "editor's picks"
-				cat = 6
+				category = ComicsCategory.EditorPicks
 			Case "everyone comics"
-				cat = 8
+				category = ComicsCategory.RatingEveryone
 			Case "teen comics"
-				cat = 9
+				category = ComicsCategory.RatingTeen
 			Case "adult comics"
-				cat = 10
+				category = ComicsCategory.RatingAdult
 		End Select
 
 		'Enumerate the new comic category
-		Comic.CurrentCategory = CType(cat, ComicsCategory)
+		Comic.CurrentCategory = category
 
 		Settings.Main.LastSelectedCategory = CInt(Comic.CurrentCategory)
 
-		DisplayComics(CType(cat, ComicsCategory))
+		DisplayComics(category)
 	End Sub
 
 	Private Sub picComic_DoubleClick(sender As Object, e As EventArgs) Handles picComic.DoubleClick
