@@ -239,7 +239,7 @@ Partial Friend Class Main
         Comics.Archive.DisplayNext()
     End Sub
 
-    Private Sub mnuGoLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuGoLast.Click
+    Private Sub mnuGoLast_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuGoLast.Click
         Comics.Archive.DisplayLastComic()
     End Sub
 
@@ -366,7 +366,7 @@ Partial Friend Class Main
         ctxComics_Report_Ended.Enabled = validComic
     End Sub
 
-    Private Sub ctxComics_MarkAsFavourite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxComics_ToggleFavourite.Click
+    Private Sub ctxComics_ToggleFavourite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxComics_ToggleFavourite.Click
         If lvwComics.SelectedItems.Count = 0 Then Exit Sub
         Dim thisComic As Comic.Definition = Nothing
 
