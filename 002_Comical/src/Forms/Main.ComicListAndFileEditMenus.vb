@@ -79,7 +79,7 @@ Namespace Forms
         comicView = Me.lvwComics.SelectedItems(0)
         If TypeOf comicView.Tag Is VirtualComic Then
           ' Virtual Comics
-          Dim directoryInfo As VirtualComic = DirectCast(comicView.Tag, VirtualComic)
+          Dim selectedVirtualComic As VirtualComic = DirectCast(comicView.Tag, VirtualComic)
 
           ' Disable Navigation
           Common.Forms.Main.mnuGoWebsitePrevious.Visible = False
@@ -89,7 +89,7 @@ Namespace Forms
           Common.Forms.Main.mnuComics_ThisComic_DownloadPrevious.Enabled = False
 
           ' Setup Archive Environment
-          Archive.Scan(directoryInfo)
+          Archive.Scan(selectedVirtualComic)
         Else
           ' Tags that aren't VirtualComic must be Definition; DirectCast throws on anything else.
           Dim comicDefinition As Definition = DirectCast(comicView.Tag, Definition)
