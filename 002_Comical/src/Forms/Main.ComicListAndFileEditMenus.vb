@@ -386,7 +386,7 @@ Namespace Forms
           Dim vcomic As VirtualComic = DirectCast(Me.lvwComics.SelectedItems(0).Tag, VirtualComic)
           message &= ControlChars.NewLine & vcomic.Name
           message &= ControlChars.NewLine & "   Path: " & Path.GetDirectoryName(vcomic.Directory)
-          message &= ControlChars.NewLine & "   VirtualType: " & Path.GetFileName(vcomic.VirtualType.ToString)
+          message &= ControlChars.NewLine & "   VirtualType: " & vcomic.VirtualType.ToString
           MessageBox.Show(message, "Comic Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
           Exit Sub
         End If
